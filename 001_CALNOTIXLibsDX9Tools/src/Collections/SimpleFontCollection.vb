@@ -1,0 +1,166 @@
+Imports Microsoft.VisualBasic.CompilerServices
+Imports Microsoft.DirectX
+Imports Microsoft.DirectX.Direct3D
+
+Namespace Collections
+
+#Region " Simple..Collection "
+
+    ''' <summary>
+    ''' A Nothing slot counts as free, and no font ever moves, so an index returned by Add stays
+    ''' valid until that slot is freed. mintActualCount counts filled slots; Count is the array
+    ''' length.
+    ''' </summary>
+    Public Class SimpleFontCollection
+#Region " Datamembers "
+
+        Private mobjItems() As Font
+        Private mintActualCount As Integer = 0
+
+#End Region
+#Region " Constructors "
+
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
+#End Region
+#Region " Methods "
+
+        ''' <summary>
+        ''' Returns the lowest empty slot, or -1 when all are filled. It is only called after the
+        ''' array exists.
+        ''' </summary>
+        Private Function FirstFreeIndex() As Integer
+            Dim mintIndex As Integer
+
+            For mintIndex = 0 To mobjItems.Length - 1
+                If mobjItems(mintIndex) Is Nothing Then Return mintIndex
+            Next
+            'no free index found.
+            Return -1
+        End Function
+        Public Function Add(ByVal Item As Font) As Integer
+            If Item Is Nothing Then Throw New ArgumentNullException("Item")
+            Dim mintIndex As Integer
+            If mobjItems Is Nothing Then
+                ' ReDim Preserve on a Nothing array creates it with one slot.
+                ReDim Preserve mobjItems(0)
+                mintIndex = 0
+            Else
+                mintIndex = FirstFreeIndex()
+                ' With no free slot, the array grows by one. The upper bound becomes the old
+                ' length, so 3 slots become 4 and the font goes to index 3.
+                If mintIndex = -1 Then
+                    'no free index, grow the array
+                    ReDim Preserve mobjItems(mobjItems.Length)
+                    mintIndex = mobjItems.Length - 1
+                End If
+            End If
+            mintActualCount += 1
+            mobjItems(mintIndex) = Item
+            Return mintIndex
+        End Function
+        Public Sub Clear()
+            ' Count returns to 0. The fonts are not disposed here.
+            Erase mobjItems
+            mobjItems = Nothing
+            mintActualCount = 0
+        End Sub
+
+#End Region
+#Region " Properties "
+
+        Default Public Property Item(ByVal Index As Integer) As Font
+            Get
+                ' An empty slot in range gives Nothing rather than an exception. After Clear,
+                ' every index throws.
+                If mobjItems Is Nothing = True Then Throw New ArgumentOutOfRangeException()
+                If Index < 0 Then Throw New ArgumentOutOfRangeException()
+                If Index > mobjItems.Length - 1 Then Throw New ArgumentOutOfRangeException
+                Return mobjItems(Index)
+            End Get
+            Set(ByVal Value As Font)
+                If mobjItems Is Nothing = True Then Throw New ArgumentOutOfRangeException()
+                If Index < 0 Then Throw New ArgumentOutOfRangeException()
+                If Index > mobjItems.Length - 1 Then Throw New ArgumentOutOfRangeException
+                ' The filled count changes only when a slot goes between empty and filled. Setting
+                ' Nothing frees the slot for a later Add.
+                If mobjItems(Index) Is Nothing Then
+                    If Value Is Nothing = False Then mintActualCount += 1
+                Else
+                    If Value Is Nothing Then mintActualCount -= 1
+                End If
+                mobjItems(Index) = Value
+            End Set
+        End Property
+        ReadOnly Property Count() As Integer
+            Get
+                ' This includes empty slots. ActualCount gives the number of fonts held.
+                If Not mobjItems Is Nothing = True Then Return mobjItems.Length Else Return 0
+            End Get
+        End Property
+        ReadOnly Property ActualCount() As Integer
+            Get
+                Return mintActualCount
+            End Get
+        End Property
+
+#End Region
+#Region " Subs "
+
+        Public Sub Remove(ByVal Index As Integer)
+            If mobjItems Is Nothing = True Then Throw New ArgumentOutOfRangeException()
+            If Index < 0 Then Throw New ArgumentOutOfRangeException()
+            If Index > mobjItems.Length - 1 Then Throw New ArgumentOutOfRangeException
+            mobjItems(Index) = Nothing
+            mintActualCount -= 1
+        End Sub
+        Public Sub Remove(ByVal Indexs() As Integer)
+            If mobjItems Is Nothing = True Then Throw New ArgumentOutOfRangeException()
+            Dim i As Integer
+            ' Entries are checked one by one, so slots listed before an out-of-range entry are
+            ' already cleared when it throws.
+            For i = Indexs.GetLowerBound(0) To Indexs.GetUpperBound(0)
+                If Indexs(i) < 0 Then Throw New ArgumentOutOfRangeException
+                If Indexs(i) > mobjItems.Length - 1 Then Throw New ArgumentOutOfRangeException()
+                mobjItems(Indexs(i)) = Nothing
+                mintActualCount -= 1
+            Next
+
+        End Sub
+        Public Sub Remove(ByVal Index As Integer, ByVal Count As Integer)
+            If mobjItems Is Nothing = True Then Throw New ArgumentOutOfRangeException()
+            If Index < 0 Then Throw New ArgumentOutOfRangeException()
+            If Index > mobjItems.Length - 1 Then Throw New ArgumentOutOfRangeException()
+            ' Index + Count has to be a valid slot. With 6 slots, Index 2 and Count 3 pass because
+            ' 5 is the last index.
+            If Index + Count > mobjItems.Length - 1 Then Throw New ArgumentException()
+            Dim i As Integer
+            For i = Index To Index + Count
+                mobjItems(i) = Nothing
+                mintActualCount -= 1
+            Next
+
+        End Sub
+        Public Sub Remove(ByVal Item As Font)
+            If mobjItems Is Nothing = True Then Throw New ArgumentOutOfRangeException()
+            Dim mintIndex As Integer
+
+            ' Array.IndexOf compares with Equals and returns the first matching slot. A font that
+            ' is not held throws.
+            mintIndex = Array.IndexOf(mobjItems, Item)
+            If mintIndex = -1 Then Throw New ArgumentOutOfRangeException()
+            mobjItems(mintIndex) = Nothing
+            mintActualCount -= 1
+
+
+        End Sub
+
+#End Region
+
+    End Class
+
+#End Region
+
+End Namespace

@@ -1,0 +1,315 @@
+Imports Microsoft.DirectX
+
+Namespace GUI
+''' <summary>
+''' A screen-space quad like GUITextured, except each stage holds a texture index, not a texture.
+''' RequestTextureCallback turns the index into a texture at draw time, so replacing the texture
+''' behind an index shows on the next render without touching the panel.
+''' </summary>
+Public Class GUIIndexed
+  Implements IGUIIndexed
+
+#Region "Members"
+
+  Private mobjParent As IGUI
+  Private mobjChildren As GUICollection
+
+  ''' <summary>
+  ''' Going by the position properties, vertex 0 is top-left, 1 bottom-left, 2 top-right and 3
+  ''' bottom-right. The triangle strip depends on this order.
+  ''' </summary>
+  Private mobjVerts(3) As Direct3D.CustomVertex.TransformedColoredTextured
+  ''' <summary>
+  ''' The constructor sets stages 0 to 7 to -1. Slot 8 keeps 0, and Render never reads it.
+  ''' </summary>
+  Private mintTextureIndex(8) As Integer
+
+  Private mobjRTCallback As RequestTexture
+
+#End Region
+
+#Region "IClientCollection"
+
+  ''' <summary>
+  ''' The child's Parent is not changed here.
+  ''' </summary>
+  Public Function AddChild(ByVal Item As IGUI) As Integer
+    Return mobjChildren.Add(Item)
+  End Function
+
+  Public Sub Remove(ByVal Index As Integer)
+    mobjChildren.Remove(Index)
+  End Sub
+
+  Public Sub Remove(ByVal Index As Integer, ByVal Count As Integer)
+    mobjChildren.Remove(Index, Count)
+  End Sub
+
+  Public Sub Remove(ByVal G As IGUI)
+    mobjChildren.Remove(G)
+  End Sub
+
+  Public Property Child(ByVal Index As Integer) As IGUI
+    Get
+      Return mobjChildren.Item(Index)
+    End Get
+    Set(ByVal value As IGUI)
+      mobjChildren.Item(Index) = value
+    End Set
+  End Property
+
+  Public ReadOnly Property ChildCount() As Integer Implements IGUI.ChildCount
+    Get
+      Return mobjChildren.Count
+    End Get
+  End Property
+
+#End Region
+
+#Region "IGUI"
+
+#Region "Properties"
+
+  Public Property Parent() As IGUI Implements IGUI.Parent
+    Get
+      Return mobjParent
+    End Get
+    Set(ByVal value As IGUI)
+      mobjParent = value
+    End Set
+  End Property
+
+  Public Property Height() As Single Implements IGUI.Height
+    Get
+      Return mobjVerts(1).Y - mobjVerts(0).Y
+    End Get
+    Set(ByVal value As Single)
+      ' The bottom vertices are placed relative to the current top vertices. Setting Top
+      ' afterwards moves only the top edge.
+      mobjVerts(1).Y = mobjVerts(0).Y + value
+      mobjVerts(3).Y = mobjVerts(2).Y + value
+    End Set
+  End Property
+
+  Public Property Left() As Single Implements IGUI.Left
+    Get
+      Return mobjVerts(0).X
+    End Get
+    Set(ByVal value As Single)
+      ' Only the left edge moves, so the width changes. To move the panel, set Left before Width.
+      mobjVerts(0).X = value
+      mobjVerts(1).X = value
+    End Set
+  End Property
+
+  Public Property Top() As Single Implements IGUI.Top
+    Get
+      Return mobjVerts(0).Y
+    End Get
+    Set(ByVal value As Single)
+      mobjVerts(0).Y = value
+      mobjVerts(2).Y = value
+    End Set
+  End Property
+
+  Public Property Width() As Single Implements IGUI.Width
+    Get
+      Return mobjVerts(2).X - mobjVerts(0).X
+    End Get
+    Set(ByVal value As Single)
+      mobjVerts(2).X = mobjVerts(0).X + value
+      mobjVerts(3).X = mobjVerts(1).X + value
+    End Set
+  End Property
+
+  Public ReadOnly Property Vertexes(ByVal Index As VertexIndex) As Direct3D.CustomVertex.TransformedColoredTextured Implements IGUI.Vertexes
+    Get
+      Return mobjVerts(Index)
+    End Get
+  End Property
+
+  Public ReadOnly Property Vertexes() As Direct3D.CustomVertex.TransformedColoredTextured()
+    Get
+      ' Returns the internal array itself, so changes made through it alter what is drawn.
+      Return mobjVerts
+    End Get
+  End Property
+
+#End Region
+
+  Public Overridable Sub Render(ByVal Device As Microsoft.DirectX.Direct3D.Device, Optional ByVal RenderChildren As Boolean = True) Implements IGUI.Render
+    For i As Integer = 0 To 7
+      ' Without a callback, all eight stages are unbound. With one, it is called for all eight
+      ' stages, including those still at -1, so it must accept -1.
+      If mobjRTCallback Is Nothing Then
+        Device.SetTexture(i, Nothing)
+      Else
+        Device.SetTexture(i, mobjRTCallback(mintTextureIndex(i)))
+      End If
+    Next
+    Device.DrawUserPrimitives(Direct3D.PrimitiveType.TriangleStrip, 2, mobjVerts)
+
+    ' Children are drawn after the parent and appear over it. Their coordinates are not offset by
+    ' the parent's position.
+    If RenderChildren Then
+      For i As Integer = 0 To mobjChildren.Count - 1
+        mobjChildren(i).Render(Device, RenderChildren)
+      Next
+    End If
+
+  End Sub
+
+#End Region
+
+#Region "Constructors"
+
+  Public Sub New(ByVal Left As Single, ByVal Top As Single, ByVal Width As Single, ByVal Height As Single, ByVal Color As System.Drawing.Color, ByVal RHW As Single)
+    MyBase.New()
+    mobjChildren = New GUICollection
+    For i As Integer = 0 To 7
+      mintTextureIndex(i) = -1
+    Next
+    SetVertexData(VertexIndex.Upper_Left, New Direct3D.CustomVertex.TransformedColoredTextured(Left, Top, 0, RHW, Color.ToArgb, 0, 0))
+    ' Texture coordinates 0 to 1 stretch the whole texture once across the quad.
+    SetVertexData(VertexIndex.Upper_Right, New Direct3D.CustomVertex.TransformedColoredTextured(Left + Width, Top, 0, RHW, Color.ToArgb, 1, 0))
+    SetVertexData(VertexIndex.Lower_Left, New Direct3D.CustomVertex.TransformedColoredTextured(Left, Top + Height, 0, RHW, Color.ToArgb, 0, 1))
+    SetVertexData(VertexIndex.Lower_Right, New Direct3D.CustomVertex.TransformedColoredTextured(Left + Width, Top + Height, 0, RHW, Color.ToArgb, 1, 1))
+  End Sub
+
+  Public Sub New(ByVal Bounds As Rectangle, ByVal Color As System.Drawing.Color, ByVal RHW As Single)
+    Me.New(Bounds.Left, Bounds.Top, Bounds.Width, Bounds.Height, Color, RHW)
+  End Sub
+
+  Public Sub New(ByVal Location As Point, ByVal Size As Size, ByVal Color As System.Drawing.Color, ByVal RHW As Single)
+    Me.New(Location.X, Location.Y, Size.Width, Size.Height, Color, RHW)
+  End Sub
+
+  Public Sub New(ByVal Left As Single, ByVal Top As Single, ByVal Width As Single, ByVal Height As Single)
+    Me.New(Left, Top, Width, Height, System.Drawing.Color.White, 0)
+  End Sub
+
+  Public Sub New(ByVal Bounds As Rectangle)
+    Me.New(Bounds.Left, Bounds.Top, Bounds.Width, Bounds.Height, System.Drawing.Color.White, 0)
+  End Sub
+
+  Public Sub New()
+    Me.New(0, 0, 100, 25, System.Drawing.Color.White, 0)
+  End Sub
+
+  Public Sub New(ByVal Left As Single, ByVal Top As Single, ByVal Width As Single, ByVal Height As Single, ByVal Color As System.Drawing.Color)
+    Me.New(Left, Top, Width, Height, Color, 0)
+  End Sub
+
+  Public Sub New(ByVal Bounds As Rectangle, ByVal Color As System.Drawing.Color)
+    Me.New(Bounds.Left, Bounds.Top, Bounds.Width, Bounds.Height, Color, 0)
+  End Sub
+
+  Public Sub New(ByVal Color As System.Drawing.Color)
+    Me.New(0, 0, 100, 25, Color, 0)
+  End Sub
+
+#End Region
+
+#Region "IGUIColored"
+
+  Public Sub SetVertexData(ByVal Index As VertexIndex, ByVal V As Direct3D.CustomVertex.TransformedColoredTextured)
+    mobjVerts(Index) = V
+  End Sub
+
+  Public Sub SetVertexData(ByVal Index As VertexIndex, ByVal TextureCords As Vector2)
+    mobjVerts(Index).Tu = TextureCords.X
+    mobjVerts(Index).Tv = TextureCords.Y
+  End Sub
+
+  Public Sub SetVertexData(ByVal Index As VertexIndex, ByVal Tu As Single, ByVal Tv As Single)
+    mobjVerts(Index).Tu = Tu
+    mobjVerts(Index).Tv = Tv
+  End Sub
+
+  Public Sub SetVertexData(ByVal RHW As Single)
+    mobjVerts(VertexIndex.Upper_Left).Rhw = RHW
+    mobjVerts(VertexIndex.Upper_Right).Rhw = RHW
+    mobjVerts(VertexIndex.Lower_Left).Rhw = RHW
+    mobjVerts(VertexIndex.Lower_Right).Rhw = RHW
+  End Sub
+
+  Public Sub SetVertexData(ByVal Index As VertexIndex, ByVal RHW As Single)
+    mobjVerts(Index).Rhw = RHW
+  End Sub
+
+  Public Sub SetVertexData(ByVal Color As System.Drawing.Color)
+    mobjVerts(VertexIndex.Upper_Left).Color = Color.ToArgb
+    mobjVerts(VertexIndex.Upper_Right).Color = Color.ToArgb
+    mobjVerts(VertexIndex.Lower_Left).Color = Color.ToArgb
+    mobjVerts(VertexIndex.Lower_Right).Color = Color.ToArgb
+  End Sub
+
+  Public Sub SetVertexData(ByVal Index As VertexIndex, ByVal Color As System.Drawing.Color)
+    mobjVerts(Index).Color = Color.ToArgb
+  End Sub
+
+  Public Sub SetVertexData(ByVal Bounds As Rectangle)
+    ' Left and Top must be set before Width and Height, because the size setters measure from the
+    ' left and top vertices.
+    Left = Bounds.Left
+    Top = Bounds.Top
+    Width = Bounds.Width
+    Height = Bounds.Height
+  End Sub
+
+  Public Sub SetVertexData(ByVal Location As Point)
+    Left = Location.X
+    Top = Location.Y
+  End Sub
+
+  Public Sub SetVertexData(ByVal Size As Size)
+    Width = Size.Width
+    Height = Size.Height
+  End Sub
+
+  Public Sub SetVertexData(ByVal Location As Point, ByVal Size As Size)
+    Left = Location.X
+    Top = Location.Y
+    Width = Size.Width
+    Height = Size.Height
+  End Sub
+
+#End Region
+
+#Region "IGUIIndexed"
+
+  Public Property RequestTextureCallback() As RequestTexture Implements IGUIIndexed.RequestTextureCallback
+    Get
+      Return mobjRTCallback
+    End Get
+    Set(ByVal value As RequestTexture)
+      mobjRTCallback = value
+    End Set
+  End Property
+
+  ''' <summary>
+  ''' Stage must be 0 to 8; other values throw IndexOutOfRangeException. The value is an index
+  ''' handed to the callback, and -1 is the starting value.
+  ''' </summary>
+  Public Property TextureIndex(ByVal Stage As Integer) As Integer
+    Get
+      Return mintTextureIndex(Stage)
+    End Get
+    Set(ByVal value As Integer)
+      mintTextureIndex(Stage) = value
+    End Set
+  End Property
+
+  Public Property TextureIndex(ByVal Stage As TextureStage) As Integer
+    Get
+      Return mintTextureIndex(Stage)
+    End Get
+    Set(ByVal value As Integer)
+      mintTextureIndex(Stage) = value
+    End Set
+  End Property
+
+#End Region
+
+End Class
+End Namespace
