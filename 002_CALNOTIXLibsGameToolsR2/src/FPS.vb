@@ -2,7 +2,6 @@ Imports System.Runtime.InteropServices
 
 ''' <summary>Used to get the FPS stats of your program.</summary>
 <ComClass(("83D3B2EF-28BE-493B-A648-3D79591CF3EA"), ("5AA03E73-7D80-4D5A-B2ED-BE814E3002A9"), ("95494DB0-5D15-4774-9AD8-D0217DB9490B"))> _
-<ClassInterface(ClassInterfaceType.None)> _
 Public Class FPS
 
 #Region "Private Members"

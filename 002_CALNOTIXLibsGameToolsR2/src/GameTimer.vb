@@ -2,7 +2,6 @@ Imports System.Runtime.InteropServices
 
 ''' <summary>Instances of this class can be used to calculate
 ''' timing information.</summary>
-<ClassInterface(ClassInterfaceType.None)> _
 <ComClass(GameTimer.ClassId, GameTimer.InterfaceId, GameTimer.EventsId)> _
 Public Class GameTimer
 

@@ -4,7 +4,6 @@ Imports System.Runtime.InteropServices
 
 ''' <summary>Provides support for conversion of Microsoft's Mesh files to
 ''' this library's mesh format.</summary>
-<ClassInterface(ClassInterfaceType.None)> _
 <ComClass(MSMeshConverter.ClassId, MSMeshConverter.InterfaceId, MSMeshConverter.EventsId)> _
 Public Class MSMeshConverter
 

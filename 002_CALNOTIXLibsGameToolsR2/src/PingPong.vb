@@ -5,7 +5,6 @@ Imports System.Runtime.InteropServices
 ''' these values staying the same.
 ''' </summary>
 <ComClass(PingPong.ClassId, PingPong.InterfaceId, PingPong.EventsId)> _
-<ClassInterface(ClassInterfaceType.None)> _
 Public Class PingPong
 
 #Region "COM GUIDs"
