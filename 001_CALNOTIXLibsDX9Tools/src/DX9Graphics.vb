@@ -193,6 +193,13 @@ Public Class DX9Graphics
         End Get
     End Property
 
+    ''' <summary>
+    ''' Creates the device on the control's window, sized to its client area.
+    ''' </summary>
+    Public Sub New(ByVal Target As Control, Optional ByVal Adapter As Integer = 0)
+        Me.New(Target.Handle, Target.ClientSize, Adapter)
+    End Sub
+
     Public Sub New(ByVal Target As IntPtr, ByVal Size As Size, Optional ByVal Adapter As Integer = 0)
         Me.New(Target, Size.Width, Size.Height, Adapter)
     End Sub
@@ -237,7 +244,7 @@ Public Class DX9Graphics
         Try
             ' Fails before any present parameter is touched. The Catch below wraps this exception,
             ' so callers see DX9ToolsModeNotAvailible only as InnerException.
-            If (Not ModeAvailible(Adapter, Width, Height, Depth)) Then
+            If (Not GeneralHelpers.ModeAvailible(Adapter, Width, Height, Depth)) Then
                 Throw New Exceptions.DX9ToolsModeNotAvailible("Could not verify that the selected resolution is compatable with the hardware", Exceptions.DX9TErrorCode.ModeNotAvailible)
             End If
             mobjPresent.BackBufferWidth = Width

@@ -170,14 +170,14 @@ Public Class GeneralHelpers
 	''' </summary>
 	Public Shared Sub RemoveTextureIndexes(ByVal Mat As MaterialTextureCombo)
 		With Mat
-			.BaseTextureIndex = -1
-			.BumpTextureIndex = -1
-			.EnvironmentTextureIndex = -1
-			.Texture3Index = -1
-			.Texture4Index = -1
-			.Texture5Index = -1
-			.Texture6Index = -1
-			.Texture7Index = -1
+			.Textures(TextureStage.Base) = -1
+			.Textures(TextureStage.Bump) = -1
+			.Textures(TextureStage.Environment) = -1
+			.Textures(TextureStage.Texture3) = -1
+			.Textures(TextureStage.Texture4) = -1
+			.Textures(TextureStage.Texture5) = -1
+			.Textures(TextureStage.Texture6) = -1
+			.Textures(TextureStage.Texture7) = -1
 		End With
 	End Sub
 #End Region

@@ -50,7 +50,7 @@ Public Class CustomAni
                     ' Pct is not clamped, so if UpdateTracks has not advanced the track,
                     ' values above 1 extrapolate past the next key.
                     Pct = (lngTime - T.BaseTime) / v3.Time
-                    V = Vector3.Lerp(v3.Vector, CType(K2, DX9Tools.Animation.KeyVector3).Vector, Pct)
+                    V = Vector3.Lerp(v3.Value, CType(K2, DX9Tools.Animation.KeyVector3).Value, Pct)
 
                     M.Scale(V)
                     v3 = Nothing
@@ -66,7 +66,7 @@ Public Class CustomAni
 
                     Dim v3 As DX9Tools.Animation.KeyVector3 = CType(Key, DX9Tools.Animation.KeyVector3)
                     Pct = (lngTime - T.BaseTime) / v3.Time
-                    V = Vector3.Lerp(v3.Vector, CType(K2, DX9Tools.Animation.KeyVector3).Vector, Pct)
+                    V = Vector3.Lerp(v3.Value, CType(K2, DX9Tools.Animation.KeyVector3).Value, Pct)
 
                     M.RotateYawPitchRoll(V.X, V.Y, V.Z)
                     v3 = Nothing
