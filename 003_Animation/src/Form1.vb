@@ -8,7 +8,9 @@ Imports CALNOTIX.Libs
 Public Class Form1
 
     Shared Sub Main()
-        Application.Run(New Form1)
+        ' Load runs the render loop until the window is closed, so Show returns only then and
+        ' no message loop is needed after it.
+        Call New Form1().Show()
     End Sub
 
     Public Sub New()
@@ -51,6 +53,9 @@ Public Class Form1
 
         ' Shows the window and pumps pending messages before the loop starts, since Load
         ' itself never returns to the message loop.
+        ' Visible already reads True while Load runs, so it is cleared first for Show to map the
+        ' window.
+        Me.Visible = False
         Me.Show()
         Application.DoEvents()
         Me.Focus()
