@@ -416,7 +416,7 @@ Public Class GeneralHelpers
 		ret = InitialState
 
 		With Stack
-			For x = 0 To Stack.Count
+			For x = 0 To Stack.Count - 1
 				' Null entries are skipped. An entry whose Function matches no Case leaves the
 				' result unchanged.
 				If Stack.Item(x) IsNot Nothing Then
