@@ -25,16 +25,18 @@ Public Class SkyBox
 	''' <param name="Verts">The verticies for the skybox, built by calling BuildBox().</param>
 	''' <remarks></remarks>
 	Public Sub Render(ByVal [Dev] As Microsoft.DirectX.Direct3D.Device, _
-	  ByVal Verts() As Object)
+	  ByVal Verts() As Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured)
 
 		Dim a As Integer
+		Dim Face(3) As Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured
 
 		' Each face reads four consecutive vertices starting at a * 4, so Verts needs at least 24
 		' entries, e.g. face 5 starts at index 20.
 		For a = 0 To 5
 			' Two triangles per strip: four vertices in strip order make one square face.
+			Array.Copy(Verts, a * 4, Face, 0, 4)
 			[Dev].DrawUserPrimitives( _
-			  Microsoft.DirectX.Direct3D.PrimitiveType.TriangleStrip, 2, Verts(a * 4))
+			  Microsoft.DirectX.Direct3D.PrimitiveType.TriangleStrip, 2, Face)
 		Next
 
 	End Sub
@@ -46,22 +48,51 @@ Public Class SkyBox
 	''' <remarks></remarks>
 	Public Function BuildBox() As Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured()
 
-		' Only elements 0 to 3 are filled below; element 4 keeps default values until the Center
-		' offset is added.
-		Dim ar(4) As Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured
+		' Six faces of four vertices each, every face in triangle-strip order.
+		Dim ar(23) As Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured
 		Dim sngA As Single
 		Dim intA, intO, intU As Integer
 
 		'sky box vertices
 		sngA = msngSize / 2
 
-		'-x face
+		'-z face
 		ar(0) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, -sngA, -sngA, 1, 1)
 		' All four corners lie at z = -half size. Texture u runs opposite to x and v runs opposite
 		' to y, so (-x, +y) maps to u 1, v 0.
 		ar(1) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, +sngA, -sngA, 1, 0)
 		ar(2) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, -sngA, -sngA, 0, 1)
 		ar(3) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, +sngA, -sngA, 0, 0)
+
+		'+z face
+		ar(4) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, -sngA, +sngA, 0, 1)
+		ar(5) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, +sngA, +sngA, 0, 0)
+		ar(6) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, -sngA, +sngA, 1, 1)
+		ar(7) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, +sngA, +sngA, 1, 0)
+
+		'-x face
+		ar(8) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, -sngA, -sngA, 0, 1)
+		ar(9) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, +sngA, -sngA, 0, 0)
+		ar(10) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, -sngA, +sngA, 1, 1)
+		ar(11) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, +sngA, +sngA, 1, 0)
+
+		'+x face
+		ar(12) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, -sngA, +sngA, 0, 1)
+		ar(13) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, +sngA, +sngA, 0, 0)
+		ar(14) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, -sngA, -sngA, 1, 1)
+		ar(15) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, +sngA, -sngA, 1, 0)
+
+		'+y face
+		ar(16) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, +sngA, -sngA, 0, 1)
+		ar(17) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, +sngA, +sngA, 0, 0)
+		ar(18) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, +sngA, -sngA, 1, 1)
+		ar(19) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, +sngA, +sngA, 1, 0)
+
+		'-y face
+		ar(20) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, -sngA, -sngA, 0, 1)
+		ar(21) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, -sngA, +sngA, 0, 0)
+		ar(22) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, -sngA, -sngA, 1, 1)
+		ar(23) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, -sngA, +sngA, 1, 0)
 
         ' The Center offset is added here, so the box surrounds Center rather than the origin;
         ' e.g. Center (0, 2, 0) and Size 10 put the upper corners at y = 7.

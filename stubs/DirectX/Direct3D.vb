@@ -342,7 +342,9 @@ Namespace Microsoft.DirectX.Direct3D
         End Sub
 
         Public Sub DrawUserPrimitives(ByVal Type As PrimitiveType, ByVal PrimitiveCount As Integer, ByVal VertexStreamZeroData As Object)
-            If VertexStreamZeroData Is Nothing Then Throw New ArgumentNullException("VertexStreamZeroData")
+            Dim Needed As Integer = If(Type = PrimitiveType.TriangleStrip, PrimitiveCount + 2, PrimitiveCount * 3)
+            Dim Data As Array = TryCast(VertexStreamZeroData, Array)
+            If Data Is Nothing OrElse Data.Length < Needed Then Throw New ArgumentException("The vertex array is too short for " & PrimitiveCount & " primitives.", "VertexStreamZeroData")
             Draws += 1
         End Sub
 
