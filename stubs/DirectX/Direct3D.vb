@@ -432,7 +432,7 @@ Namespace Microsoft.DirectX.Direct3D
                 For i As Integer = 0 To 3
                     C(i) = CInt(Single.Parse(Numbers(i), Globalization.CultureInfo.InvariantCulture) * 255)
                 Next
-                Dim M As ExtendedMaterial
+                Dim M As New ExtendedMaterial
                 M.Material3D.Diffuse = Color.FromArgb(C(3), C(0), C(1), C(2))
                 Dim t As Integer = Body.IndexOf("TextureFilename")
                 If t >= 0 Then

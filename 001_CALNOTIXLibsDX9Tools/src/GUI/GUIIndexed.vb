@@ -153,7 +153,7 @@ Public Class GUIIndexed
     ' the parent's position.
     If RenderChildren Then
       For i As Integer = 0 To mobjChildren.Count - 1
-        mobjChildren(i).Render(Device, RenderChildren)
+        If mobjChildren(i) IsNot Nothing Then mobjChildren(i).Render(Device, RenderChildren)
       Next
     End If
 

@@ -155,7 +155,7 @@ Public Class GUITextured
     ' parent's position, so their coordinates are screen coordinates.
     If RenderChildren Then
       For i As Integer = 0 To mobjChildren.Count - 1
-        mobjChildren(i).Render(Device, RenderChildren)
+        If mobjChildren(i) IsNot Nothing Then mobjChildren(i).Render(Device, RenderChildren)
       Next
     End If
 
