@@ -554,6 +554,3 @@ Namespace Microsoft.DirectX.Direct3D
     End Class
 
 End Namespace
-
-Namespace Microsoft.DirectX.Direct3DX
-End Namespace
