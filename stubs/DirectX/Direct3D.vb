@@ -261,7 +261,7 @@ Namespace Microsoft.DirectX.Direct3D
         Private ReadOnly mobjSamplers(15) As SamplerStates
         Private ReadOnly mobjTextures(15) As BaseTexture
         Private ReadOnly mobjTransforms As New Dictionary(Of TransformType, Matrix)
-        Private mintInScene As Integer
+        Private mblnInScene As Boolean
 
         Public Sub New(ByVal Adapter As Integer, ByVal Type As DeviceType, ByVal Target As IntPtr, ByVal Flags As CreateFlags, ByVal Parameters As PresentParameters)
             If Parameters Is Nothing Then Throw New ArgumentNullException("Parameters")
@@ -303,14 +303,14 @@ Namespace Microsoft.DirectX.Direct3D
         End Sub
 
         Public Sub BeginScene()
-            If mintInScene > 0 Then Throw New InvalidOperationException("BeginScene called inside a scene.")
-            mintInScene += 1
+            If mblnInScene Then Throw New InvalidOperationException("BeginScene called inside a scene.")
+            mblnInScene = True
             Scenes += 1
         End Sub
 
         Public Sub EndScene()
-            If mintInScene = 0 Then Throw New InvalidOperationException("EndScene called without BeginScene.")
-            mintInScene -= 1
+            If Not mblnInScene Then Throw New InvalidOperationException("EndScene called without BeginScene.")
+            mblnInScene = False
         End Sub
 
         Public Sub Present()

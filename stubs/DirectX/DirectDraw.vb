@@ -33,15 +33,12 @@ Namespace Microsoft.DirectX.DirectDraw
         Implements IDisposable
 
         Public CooperativeLevel As CooperativeLevelFlags
-        Public CooperativeWindow As Control
         Public DisplayMode As Size
-        Public DisplayBitCount As Integer
 
         Public Sub New(ByVal Flags As CreateFlags)
         End Sub
 
         Public Sub SetCooperativeLevel(ByVal Window As Control, ByVal Flags As CooperativeLevelFlags)
-            CooperativeWindow = Window
             CooperativeLevel = Flags
         End Sub
 
@@ -49,7 +46,6 @@ Namespace Microsoft.DirectX.DirectDraw
             If (CooperativeLevel And CooperativeLevelFlags.FullscreenExclusive) <> CooperativeLevelFlags.FullscreenExclusive Then _
                 Throw New DirectXException("SetDisplayMode needs the exclusive full-screen level.")
             DisplayMode = New Size(Width, Height)
-            DisplayBitCount = BitCount
         End Sub
 
         Public Sub RestoreDisplayMode()

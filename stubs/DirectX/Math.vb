@@ -97,20 +97,19 @@ Namespace Microsoft.DirectX
         End Property
 
         Public Shared Function Add(ByVal A As Matrix, ByVal B As Matrix) As Matrix
-            Dim X = A.ToArray(), Y = B.ToArray()
-            For r As Integer = 0 To 3
-                For c As Integer = 0 To 3
-                    X(r, c) += Y(r, c)
-                Next
-            Next
-            Return FromArray(X)
+            Return Combine(A, B, 1)
         End Function
 
         Public Shared Function Subtract(ByVal A As Matrix, ByVal B As Matrix) As Matrix
+            Return Combine(A, B, -1)
+        End Function
+
+        ''' <summary>A + Sign * B, element by element.</summary>
+        Private Shared Function Combine(ByVal A As Matrix, ByVal B As Matrix, ByVal Sign As Single) As Matrix
             Dim X = A.ToArray(), Y = B.ToArray()
             For r As Integer = 0 To 3
                 For c As Integer = 0 To 3
-                    X(r, c) -= Y(r, c)
+                    X(r, c) += Sign * Y(r, c)
                 Next
             Next
             Return FromArray(X)
