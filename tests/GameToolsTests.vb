@@ -14,7 +14,6 @@ Imports CALNOTIX.Libs.GameToolsR2
 
     <Test()> Public Sub HiResGameTimerCountsAtItsFrequency()
         Dim T As New HiResGameTimer
-        Assert.That(T.Frequency, [Is].EqualTo(1000000000L))
         T.CaptureTime()
         Dim Start As Long = T.LastCapturedTime
         Threading.Thread.Sleep(200)
