@@ -104,4 +104,18 @@ Imports CALNOTIX.Libs.DX9Tools.Collections
         Assert.That(Layers.ActualCount, [Is].EqualTo(2))
     End Sub
 
+    <Test()> Public Sub SparseRemoveOfARangeClearsExactlyThatRange()
+        Dim Cams = Enumerable.Range(0, 5).Select(Function(i) New Camera).ToArray()
+        Dim S As New SimpleCameraCollection
+        For Each Item In Cams
+            S.Add(Item)
+        Next
+        S.Remove(1, 2)
+        Assert.That(Enumerable.Range(0, 5).Select(Function(i) S(i) Is Nothing), [Is].EqualTo(New Boolean() {False, True, True, False, False}))
+        Assert.That(S.ActualCount, [Is].EqualTo(3))
+        S.Remove(3, 2)
+        Assert.That(New Object() {S(3), S(4), S.ActualCount}, [Is].EqualTo(New Object() {Nothing, Nothing, 1}))
+        Assert.Throws(Of ArgumentException)(Sub() S.Remove(4, 2))
+    End Sub
+
 End Class

@@ -170,16 +170,16 @@ Namespace Collections
         ''' Removes item(s) from the collection.
         ''' </summary>
         ''' <param name="Index">The zero based index to start from.</param>
-        ''' <param name="Count">The zero based index plus the actual count.</param>
+        ''' <param name="Count">The number of slots to clear, from Index on.</param>
         ''' <exception cref="ArgumentOutOfRangeException">If the passed index is not in the collection.</exception>
         ''' <exception cref="ArgumentException">If An invalid parameter combination is passed to the method.</exception>
         Public Sub Remove(ByVal Index As Integer, ByVal Count As Integer)
             If mobjItems Is Nothing Then Throw New ArgumentOutOfRangeException
             If Index < 0 Then Throw New ArgumentOutOfRangeException
             If Index > mobjItems.Length - 1 Then Throw New ArgumentOutOfRangeException
-            If Index + Count > mobjItems.Length - 1 Then Throw New ArgumentException
+            If Index + Count > mobjItems.Length Then Throw New ArgumentException
             Dim i As Integer
-            For i = Index To Index + Count
+            For i = Index To Index + Count - 1
                 mobjItems(i) = Nothing
                 mintActualCount -= 1
             Next
@@ -537,9 +537,9 @@ Namespace Collections
             If mobjItems Is Nothing Then Throw New ArgumentOutOfRangeException
             If Index < 0 Then Throw New ArgumentOutOfRangeException
             If Index > mobjItems.Length - 1 Then Throw New ArgumentOutOfRangeException
-            If Index + Count > mobjItems.Length - 1 Then Throw New ArgumentException
+            If Index + Count > mobjItems.Length Then Throw New ArgumentException
             Dim i As Integer
-            For i = Index To Index + Count
+            For i = Index To Index + Count - 1
                 mobjItems(i) = Nothing
                 mintActualCount -= 1
             Next

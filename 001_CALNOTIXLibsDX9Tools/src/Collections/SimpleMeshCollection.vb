@@ -133,11 +133,11 @@ Namespace Collections
             If mobjItems Is Nothing = True Then Throw New ArgumentOutOfRangeException()
             If Index < 0 Then Throw New ArgumentOutOfRangeException()
             If Index > mobjItems.Length - 1 Then Throw New ArgumentOutOfRangeException()
-            ' Index + Count must itself be a valid slot. With 6 slots, Index 2 and Count 3 pass
-            ' because 5 is the last index.
-            If Index + Count > mobjItems.Length - 1 Then Throw New ArgumentException()
+            ' The range must end inside the array. With 5 slots, Index 3 and Count 2 clear slots 3 and
+            ' 4. A Count of 0 clears nothing.
+            If Index + Count > mobjItems.Length Then Throw New ArgumentException()
             Dim i As Integer
-            For i = Index To Index + Count
+            For i = Index To Index + Count - 1
                 mobjItems(i) = Nothing
                 mintActualCount -= 1
             Next
