@@ -83,10 +83,13 @@ Imports CALNOTIX.Libs.DX9Tools.Exceptions
         C.SetLookAt(1, 2, 3)
         Assert.That(C.Device.GetTransform(TransformType.View).M43, [Is].EqualTo(7.0711F).Within(0.0001F))
         C.Reset(True)
-        ' A quarter turn of yaw swings the look-at from straight ahead (+Z) to the right (+X).
-        C.Rotate(New Vector3(CSng(Math.PI / 2), 0, 0))
-        Assert.That(C.LookAt.X, [Is].EqualTo(100.0F).Within(0.001F))
-        Assert.That(C.LookAt.Z, [Is].EqualTo(-100.0F).Within(0.001F))
+        ' A quarter turn of yaw (in degrees) swings the look-at from straight ahead (+Z) to the
+        ' right (+X); the up vector stays a direction of length 1.
+        C.AutoUpdateView = True
+        C.Rotate(New Vector3(90, 0, 0), True)
+        Assert.That(New Single() {C.LookAt.X, C.LookAt.Y, C.LookAt.Z}, [Is].EqualTo(New Single() {100, 0, -100}).Within(0.001F))
+        Assert.That(New Single() {C.Orientation.X, C.Orientation.Y, C.Orientation.Z}, [Is].EqualTo(New Single() {0, 1, 0}).Within(0.001F))
+        Assert.That(C.Device.GetTransform(TransformType.View).M13, [Is].EqualTo(1.0F).Within(0.001F))
         C.SetLookAt(100, 0, -100)
         Assert.That(C.GetRotation(Orientation.XZ), [Is].EqualTo(0))
         C.SetLookAt(-100, 0, -200)

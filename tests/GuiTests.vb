@@ -114,7 +114,7 @@ Imports CALNOTIX.Libs.DX9Tools.Sprites
         Dim Textures As New Collections.SimpleTextureCollection
         Textures.Add(Listed)
         Dim S As New SpriteBlt(NewDevice())
-        Dim T As New SpriteTransformTextured(True, True) With {.Texture = Own, .TextureIndex = 0, .TransformMatrix = Matrix.Scaling(New Vector3(2, 2, 1)), .Translation = New Vector2(5, 6)}
+        Dim T As New SpriteTransformTextured(True, True) With {.Texture = Own, .TextureIndex = 0, .TransformMatrix = Matrix.Scaling(New Vector3(2, 2, 1)), .Translation = New Vector2(5, 6), .Rotation = 90}
         S.Draw(T, Textures)
         Assert.That(S.Sprite.Texture, [Is].SameAs(Listed))
         Assert.That(S.Sprite.Transform.M11, [Is].EqualTo(2.0F))
@@ -123,6 +123,8 @@ Imports CALNOTIX.Libs.DX9Tools.Sprites
         S.Draw(T, Textures)
         Assert.That(S.Sprite.Texture, [Is].SameAs(Own))
         Assert.That(S.Sprite.Position, [Is].EqualTo(New Vector2(5, 6)))
+        ' Rotation is given in degrees and reaches the sprite in radians.
+        Assert.That(S.Sprite.Rotation, [Is].EqualTo(CSng(Math.PI / 2)).Within(0.0001F))
         Dim Plain As New SpriteTransform(True) With {.TransformMatrix = Matrix.Translation(New Vector3(7, 0, 0))}
         S.Draw(Plain, Textures, 0, New Rectangle(0, 0, 1, 1))
         Assert.That(S.Sprite.Transform.M41, [Is].EqualTo(7.0F))

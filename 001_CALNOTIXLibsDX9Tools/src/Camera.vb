@@ -184,14 +184,16 @@ Public Class Camera
     ''' <param name="RotateOrientation">(Optional) Rotate the orientation as well?  Defaults to false.</param>
     ''' <remarks>Rotation is in degrees.</remarks>
     Public Sub Rotate(ByVal Rotation As Vector3, Optional ByVal RotateOrientation As Boolean = False)
+        ' RotateAroundAxis takes radians.
+        Rotation = New Vector3(Geometry.DegreeToRadian(Rotation.X), Geometry.DegreeToRadian(Rotation.Y), Geometry.DegreeToRadian(Rotation.Z))
         ' Rotate the lookat.
         mtypLookAt = MathHelpers.RotateAroundAxis(mtypPosition, mtypLookAt, Rotation)
 
         ' When false, the up vector keeps its old value while LookAt moves. A rotation that
         ' brings the view direction parallel to it leaves LookAtLH without a valid up axis.
         If RotateOrientation = True Then
-            ' Rotate the Orientation.
-            mtypOrientation = MathHelpers.RotateAroundAxis(mtypPosition, mtypOrientation, Rotation)
+            ' Rotate the Orientation, a direction, about the origin.
+            mtypOrientation = MathHelpers.RotateAroundAxis(New Vector3, mtypOrientation, Rotation)
         End If
 
         ' Update the view.

@@ -533,7 +533,7 @@ Namespace Sprites
             If (Sprite.UseTransformMatrix) Then
                 mobjSprite.DrawTransform(Texture, SourceRectangle, Sprite.TransformMatrix, Sprite.Color)
             Else
-                mobjSprite.Draw(Texture, SourceRectangle, Sprite.Scaling, Sprite.RotationCenter, Sprite.Rotation, Sprite.Translation, Sprite.Color)
+                mobjSprite.Draw(Texture, SourceRectangle, Sprite.Scaling, Sprite.RotationCenter, Geometry.DegreeToRadian(Sprite.Rotation), Sprite.Translation, Sprite.Color)
             End If
 
         End Sub
@@ -549,7 +549,7 @@ Namespace Sprites
             If (Sprite.UseTransformMatrix) Then
                 mobjSprite.DrawTransform(TextureCollection(Index), SourceRectangle, Sprite.TransformMatrix, Sprite.Color)
             Else
-                mobjSprite.Draw(TextureCollection(Index), SourceRectangle, Sprite.Scaling, Sprite.RotationCenter, Sprite.Rotation, Sprite.Translation, Sprite.Color)
+                mobjSprite.Draw(TextureCollection(Index), SourceRectangle, Sprite.Scaling, Sprite.RotationCenter, Geometry.DegreeToRadian(Sprite.Rotation), Sprite.Translation, Sprite.Color)
             End If
         End Sub
 
@@ -572,9 +572,9 @@ Namespace Sprites
                 End If
             Else
                 If (Sprite.UseTextureIndex) Then
-                    mobjSprite.Draw(TextureCollection(Sprite.TextureIndex), Sprite.SourceRectangle, Sprite.Scaling, Sprite.RotationCenter, Sprite.Rotation, Sprite.Translation, Sprite.Color)
+                    mobjSprite.Draw(TextureCollection(Sprite.TextureIndex), Sprite.SourceRectangle, Sprite.Scaling, Sprite.RotationCenter, Geometry.DegreeToRadian(Sprite.Rotation), Sprite.Translation, Sprite.Color)
                 Else
-                    mobjSprite.Draw(Sprite.Texture, Sprite.SourceRectangle, Sprite.Scaling, Sprite.RotationCenter, Sprite.Rotation, Sprite.Translation, Sprite.Color)
+                    mobjSprite.Draw(Sprite.Texture, Sprite.SourceRectangle, Sprite.Scaling, Sprite.RotationCenter, Geometry.DegreeToRadian(Sprite.Rotation), Sprite.Translation, Sprite.Color)
                 End If
             End If
 
