@@ -21,15 +21,18 @@ Imports CALNOTIX.Libs.DX9Tools
             G.Clear(New Rectangle(0, 0, 10, 10), Color.Blue.ToArgb)
             Assert.That(G.BackSurface.Bitmap.GetPixel(50, 50).ToArgb, [Is].EqualTo(Color.Red.ToArgb))
             G.DestinationRectangle = New Rectangle(300, 200, 400, 200)
+            Dim Around = {G.FrontSurface.Bitmap.GetPixel(299, 300), G.FrontSurface.Bitmap.GetPixel(700, 300)}
             G.Present()
             ' Stretched twice as large onto the screen-sized front surface.
             Assert.That(G.FrontSurface.Bitmap.GetPixel(400, 300).ToArgb, [Is].EqualTo(Color.Red.ToArgb))
             Assert.That(G.FrontSurface.Bitmap.GetPixel(315, 215).ToArgb, [Is].EqualTo(Color.Blue.ToArgb))
-            Assert.That(G.FrontSurface.Bitmap.GetPixel(299, 300).ToArgb, [Is].Not.EqualTo(Color.Red.ToArgb))
+            Assert.That({G.FrontSurface.Bitmap.GetPixel(299, 300), G.FrontSurface.Bitmap.GetPixel(700, 300)}, [Is].EqualTo(Around))
             G.Present(True)
             Assert.That(G.FrontSurface.Bitmap.GetPixel(305, 205).ToArgb, [Is].EqualTo(Color.Blue.ToArgb))
             G.ResizeBackBuffer(50, 40)
             Assert.That(G.BackSurface.Bitmap.Size, [Is].EqualTo(New Size(50, 40)))
+            Assert.That(New DX9DDGraphicsWin(F, CreateFlags.Default, 320, 200).BackSurface.Bitmap.Size, [Is].EqualTo(New Size(320, 200)))
+            Assert.That(New DX9DDGraphicsWin(F, CreateFlags.Default, New Size(96, 72)).BackSurface.Bitmap.Size, [Is].EqualTo(New Size(96, 72)))
         End Using
     End Sub
 

@@ -204,9 +204,9 @@ Public Class DX9DDGraphicsWin
         mobjSurfaceFront.Clipper = New Clipper(mobjDevice)
         mobjSurfaceFront.Clipper.Window = Ctrl
 
-        ' The back buffer starts at the control's client size. A 640x480 client area gives a
-        ' 640x480 back buffer.
-        ResizeBackBuffer(Ctrl)
+        ' The back buffer starts at the size the constructor was given (the control's client size
+        ' where it was given none). A Width of 320 and a Height of 200 give a 320x200 back buffer.
+        ResizeBackBuffer(Width, Height)
 
     End Sub
 

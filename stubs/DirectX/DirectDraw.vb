@@ -177,6 +177,9 @@ Namespace Microsoft.DirectX.DirectDraw
         ''' <summary>Stretches Source over Destination.</summary>
         Public Sub Draw(ByVal Destination As Rectangle, ByVal Source As Surface, ByVal Flags As DrawFlags)
             Using G As Graphics = Graphics.FromImage(mobjBitmap)
+                ' Nearest pixel, sampled at pixel centres: no blending past Destination's edges.
+                G.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
+                G.PixelOffsetMode = Drawing2D.PixelOffsetMode.Half
                 G.DrawImage(Source.Bitmap, Destination)
             End Using
             Paint()
