@@ -48,9 +48,10 @@ Imports CALNOTIX.Libs.DX9Tools.Collections
         Assert.That(Conversion.PointFToVector2(New PointF(1.5F, 2)), [Is].EqualTo(New Vector2(1.5F, 2)))
         Dim L As Light = LightHelpers.CreateDirectionalLight(Color.Red, Direction.Y Or Direction.Z)
         Assert.That(L.Type, [Is].EqualTo(LightType.Directional))
-        Assert.That(L.Position, [Is].EqualTo(New Vector3(0, -1, 0)))
+        Assert.That(L.Direction, [Is].EqualTo(New Vector3(0, -1, 0)))
         Assert.That(L.Diffuse, [Is].EqualTo(Color.Red))
-        Assert.That(LightHelpers.CreateDirectionalLight(Color.Red, Direction.None).Position, [Is].EqualTo(New Vector3(0, 0, -1)))
+        Assert.That(LightHelpers.CreateDirectionalLight(Color.Red, Direction.None).Direction, [Is].EqualTo(New Vector3(0, 0, -1)))
+        Assert.That(LightHelpers.CreateDirectionalLight(Color.Red, Direction.X).Direction, [Is].EqualTo(New Vector3(-1, 0, 0)))
     End Sub
 
     <Test()> Public Sub UVMathRestrictionAndViewport()

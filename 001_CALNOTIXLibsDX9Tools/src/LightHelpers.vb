@@ -5,19 +5,18 @@ Public Class LightHelpers
   Public Shared Function CreateDirectionalLight(ByVal Color As System.Drawing.Color, ByVal Orient As Direction) As Microsoft.DirectX.Direct3D.Light
     Dim L As New Microsoft.DirectX.Direct3D.Light
     L.Type = Direct3D.LightType.Directional
-    L.Position = New Vector3(0, 0, -1)
+    L.Direction = New Vector3(0, 0, -1)
 
-    ' Only the first flag found in the order X, Y, Z is used. None keeps the default position (0,
+    ' Only the first flag found in the order X, Y, Z is used. None keeps the default direction (0,
     ' 0, -1).
     If Orient = Direction.None Then
     ElseIf Orient And Direction.X Then
-      L.Position = New Vector3(-1, 0, 0)
+      L.Direction = New Vector3(-1, 0, 0)
     ElseIf Orient And Direction.Y Then
-      L.Position = New Vector3(0, -1, 0)
+      L.Direction = New Vector3(0, -1, 0)
     ElseIf Orient And Direction.Z Then
-      L.Position = New Vector3(0, 0, -1)
+      L.Direction = New Vector3(0, 0, -1)
     End If
-    L.Direction = New Vector3(0, 0, 0)
     L.Ambient = Color
     L.Diffuse = L.Ambient
     Return L
