@@ -23,18 +23,31 @@ Public Class SkyBox
 	''' </summary>
 	''' <param name="Dev">The active device, used for the scene.</param>
 	''' <param name="Verts">The verticies for the skybox, built by calling BuildBox().</param>
-	''' <remarks></remarks>
+	''' <param name="TextureCollection">(Optional) The textures that TextureIndexes point into when UseTextureIIndexes is set.</param>
+	''' <remarks>Each face's texture is set on stage 0 before it is drawn.</remarks>
 	Public Sub Render(ByVal [Dev] As Microsoft.DirectX.Direct3D.Device, _
-	  ByVal Verts() As Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured)
+	  ByVal Verts() As Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured, _
+	  Optional ByVal TextureCollection As Collections.SimpleTextureCollection = Nothing)
 
 		Dim a As Integer
 		Dim Face(3) As Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured
+		' The faces in BuildBox's order.
+		Dim Faces() As CubeMapFace = {CubeMapFace.NegativeZ, CubeMapFace.PositiveZ, CubeMapFace.NegativeX, _
+		  CubeMapFace.PositiveX, CubeMapFace.PositiveY, CubeMapFace.NegativeY}
 
 		' Each face reads four consecutive vertices starting at a * 4, so Verts needs at least 24
 		' entries, e.g. face 5 starts at index 20.
 		For a = 0 To 5
 			' Two triangles per strip: four vertices in strip order make one square face.
 			Array.Copy(Verts, a * 4, Face, 0, 4)
+			If mblnUseTextureIndexes = False Then
+				[Dev].SetTexture(0, mobjTextures(Faces(a)))
+			ElseIf (mobjTextureIndexes(Faces(a)) <> -1) And (TextureCollection IsNot Nothing) Then
+				[Dev].SetTexture(0, TextureCollection(mobjTextureIndexes(Faces(a))))
+			Else
+				' An index of -1, or no collection, means no texture.
+				[Dev].SetTexture(0, Nothing)
+			End If
 			[Dev].DrawUserPrimitives( _
 			  Microsoft.DirectX.Direct3D.PrimitiveType.TriangleStrip, 2, Face)
 		Next
@@ -48,7 +61,9 @@ Public Class SkyBox
 	''' <remarks></remarks>
 	Public Function BuildBox() As Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured()
 
-		' Six faces of four vertices each, every face in triangle-strip order.
+		' Six faces of four vertices each, every face in triangle-strip order and counter-clockwise
+		' seen from the centre: -z, +z, -x, +x, +y, -y (CubeMapFace NegativeZ, PositiveZ, NegativeX,
+		' PositiveX, PositiveY, NegativeY), the order Render draws and textures them in.
 		Dim ar(23) As Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured
 		Dim sngA As Single
 		Dim intA, intO, intU As Integer
@@ -66,32 +81,32 @@ Public Class SkyBox
 
 		'+z face
 		ar(4) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, -sngA, +sngA, 0, 1)
-		ar(5) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, +sngA, +sngA, 0, 0)
-		ar(6) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, -sngA, +sngA, 1, 1)
+		ar(5) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, -sngA, +sngA, 1, 1)
+		ar(6) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, +sngA, +sngA, 0, 0)
 		ar(7) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, +sngA, +sngA, 1, 0)
 
 		'-x face
 		ar(8) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, -sngA, -sngA, 0, 1)
-		ar(9) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, +sngA, -sngA, 0, 0)
-		ar(10) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, -sngA, +sngA, 1, 1)
+		ar(9) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, -sngA, +sngA, 1, 1)
+		ar(10) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, +sngA, -sngA, 0, 0)
 		ar(11) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, +sngA, +sngA, 1, 0)
 
 		'+x face
 		ar(12) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, -sngA, +sngA, 0, 1)
-		ar(13) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, +sngA, +sngA, 0, 0)
-		ar(14) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, -sngA, -sngA, 1, 1)
+		ar(13) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, -sngA, -sngA, 1, 1)
+		ar(14) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, +sngA, +sngA, 0, 0)
 		ar(15) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, +sngA, -sngA, 1, 0)
 
 		'+y face
 		ar(16) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, +sngA, -sngA, 0, 1)
-		ar(17) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, +sngA, +sngA, 0, 0)
-		ar(18) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, +sngA, -sngA, 1, 1)
+		ar(17) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, +sngA, -sngA, 1, 1)
+		ar(18) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, +sngA, +sngA, 0, 0)
 		ar(19) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, +sngA, +sngA, 1, 0)
 
 		'-y face
 		ar(20) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, -sngA, -sngA, 0, 1)
-		ar(21) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, -sngA, +sngA, 0, 0)
-		ar(22) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, -sngA, -sngA, 1, 1)
+		ar(21) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, -sngA, -sngA, 1, 1)
+		ar(22) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(-sngA, -sngA, +sngA, 0, 0)
 		ar(23) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionTextured(+sngA, -sngA, +sngA, 1, 0)
 
         ' The Center offset is added here, so the box surrounds Center rather than the origin;
