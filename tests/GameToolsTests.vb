@@ -95,6 +95,24 @@ Imports CALNOTIX.Libs.GameToolsR2
         Assert.Throws(Of ArgumentOutOfRangeException)(Sub() B.Min = New Vector3(2, 0, 0))
     End Sub
 
+    <Test()> Public Sub ParticleBoxKeepsParticlesOutOfItsInnerBox()
+        Dim B As New ParticleBox With {.Max = New Vector3(4, 1, 3), .Min = New Vector3(-2, -1, 0)}
+        B.InnerMax = New Vector3(3, 0.5F, 2.5F)
+        B.InnerMin = New Vector3(-1, -0.5F, 0.5F)
+        B.Center = B.Min
+        B.SetParticleCount(1000)
+        B.RandomizeParticles(5)
+        Dim Inside = Function(P As Vector3) New Boolean() {P.X > -1 And P.X < 3, P.Y > -0.5 And P.Y < 0.5, P.Z > 0.5 And P.Z < 2.5}
+        Dim Points As Vector3() = B.GetParticles()
+        Assert.That(Points.Count(Function(P) Inside(P).All(Function(Hit) Hit)), [Is].EqualTo(0))
+        Assert.That(Points.All(Function(P) P.X >= -2 And P.X < 4 And P.Y >= -1 And P.Y < 1 And P.Z >= 0 And P.Z < 3), [Is].True)
+        ' The rest of the outer box is filled: beside the inner box on every axis.
+        For Axis As Integer = 0 To 2
+            Dim Outside As Integer = Axis
+            Assert.That(Points.Any(Function(P) Inside(P).Where(Function(Hit, i) i <> Outside).All(Function(Hit) Hit)), [Is].True)
+        Next
+    End Sub
+
     <Test()> Public Sub ParticleSpherePlacesParticlesBetweenMinAndMaxFromItsCenter()
         Dim S As New ParticleSphere With {.Min = 2, .Max = 5, .Center = New Vector3(1, 1, 1)}
         S.SetParticleCount(200)
@@ -123,6 +141,13 @@ Imports CALNOTIX.Libs.GameToolsR2
         Assert.Throws(Of ArgumentOutOfRangeException)(Sub() S.GetParticles(-1, 1))
         Assert.Throws(Of ArgumentOutOfRangeException)(Sub() S.GetParticles(8, 1))
         Assert.Throws(Of ArgumentOutOfRangeException)(Sub() S.GetParticles(0, 0))
+        ' A range one past the end is refused before any slot is touched.
+        Dim All As Vector3() = S.GetParticles(0, 8)
+        Assert.Throws(Of ArgumentOutOfRangeException)(Sub() S.RandomizeParticles(6, 3, 1))
+        Assert.Throws(Of ArgumentOutOfRangeException)(Sub() S.GetParticles(0, 9))
+        Assert.That(S.GetParticles(), [Is].EqualTo(All))
+        S.RandomizeParticles(6, 2, 1)
+        Assert.That(S.Particles(7), [Is].Not.EqualTo(All(7)))
         Assert.Throws(Of ArgumentOutOfRangeException)(Sub() S.RandomizeParticles(0, 0, 1))
         Assert.Throws(Of ArgumentOutOfRangeException)(Sub() S.Particles(8) = Kept)
         Assert.Throws(Of ArgumentOutOfRangeException)(Sub() S.SetParticleCount(-1))

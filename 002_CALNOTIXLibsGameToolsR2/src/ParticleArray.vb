@@ -117,9 +117,9 @@ Public MustInherit Class ParticleArray : Implements IParticleArray
       If (StartIndex < 0) Then Throw New ArgumentOutOfRangeException("StartIndex")
       ' The same range checks as RandomizeParticles are applied before any element is read.
       If (StartIndex > mintNumberOfParticles - 1) Then Throw New ArgumentOutOfRangeException("StartIndex")
-      If ((Count - 1) > mintNumberOfParticles) Then Throw New ArgumentOutOfRangeException("Count")
+      If ((Count - 1) > mintNumberOfParticles - 1) Then Throw New ArgumentOutOfRangeException("Count")
       If (Count < 1) Then Throw New ArgumentOutOfRangeException("Count")
-      If ((StartIndex + Count - 1) > mintNumberOfParticles) Then Throw New ArgumentOutOfRangeException("Count")
+      If ((StartIndex + Count - 1) > mintNumberOfParticles - 1) Then Throw New ArgumentOutOfRangeException("Count")
       '//IF: End checks....................................................
 
       '//IF: Assign the first one....

@@ -111,7 +111,7 @@ Public Class ParticleBox : Inherits CALNOTIX.Libs.GameToolsR2.ParticleArray
    ''' <summary>
    ''' Fills slots StartIndex through StartIndex + Count - 1 with Center plus a random offset
    ''' inside the box size. For example, Min (-1,-1,-1), Max (1,1,1) and Center (5,0,0) put X
-   ''' between 5 and 7.
+   ''' between 5 and 7. No particle stands for a point strictly inside InnerMin to InnerMax.
    ''' </summary>
    Public Overrides Sub RandomizeParticles(ByVal StartIndex As Integer, _
                                            ByVal Count As Integer, _
@@ -119,12 +119,13 @@ Public Class ParticleBox : Inherits CALNOTIX.Libs.GameToolsR2.ParticleArray
       Dim vecRange As Vector3
       Dim Counter As Integer
       Dim vecDisp As Vector3
+      Dim vecPoint As Vector3
       '//IF: Check for error conditions.....................................
       If (StartIndex < 0) Then Throw New ArgumentOutOfRangeException("StartIndex")
       If (StartIndex > mintNumberOfParticles - 1) Then Throw New ArgumentOutOfRangeException("StartIndex")
-      If ((Count - 1) > mintNumberOfParticles) Then Throw New ArgumentOutOfRangeException("Count")
+      If ((Count - 1) > mintNumberOfParticles - 1) Then Throw New ArgumentOutOfRangeException("Count")
       If (Count < 1) Then Throw New ArgumentOutOfRangeException("Count")
-      If ((StartIndex + Count - 1) > mintNumberOfParticles) Then Throw New ArgumentOutOfRangeException("Count")
+      If ((StartIndex + Count - 1) > mintNumberOfParticles - 1) Then Throw New ArgumentOutOfRangeException("Count")
       '//IF: End checks....................................................
 
       '//IF: Create the range vector....
@@ -136,15 +137,21 @@ Public Class ParticleBox : Inherits CALNOTIX.Libs.GameToolsR2.ParticleArray
       Call Randomize(RandomSeed)
 
       For Counter = StartIndex To StartIndex + Count - 1
-         '//IF: Create a random vector....
-         vecDisp = New Vector3
-         With vecDisp
-            ' Rnd is in [0, 1), so an offset can reach the lower face of the range but never
-            ' the full range value.
-            .X = vecRange.X * Rnd()
-            .Y = vecRange.Y * Rnd()
-            .Z = vecRange.Z * Rnd()
-         End With
+         ' The offset is drawn again while Min + offset lies strictly inside the inner box.
+         Do
+            '//IF: Create a random vector....
+            vecDisp = New Vector3
+            With vecDisp
+               ' Rnd is in [0, 1), so an offset can reach the lower face of the range but never
+               ' the full range value.
+               .X = vecRange.X * Rnd()
+               .Y = vecRange.Y * Rnd()
+               .Z = vecRange.Z * Rnd()
+            End With
+            vecPoint = Vector3.Add(mobjMin, vecDisp)
+         Loop While vecPoint.X > mobjInnerMin.X And vecPoint.X < mobjInnerMax.X And _
+                    vecPoint.Y > mobjInnerMin.Y And vecPoint.Y < mobjInnerMax.Y And _
+                    vecPoint.Z > mobjInnerMin.Z And vecPoint.Z < mobjInnerMax.Z
 
          '//IF: Add this to the center...
          mobjParticles(Counter) = Vector3.Add(vecDisp, mobjCenter)

@@ -24,9 +24,9 @@ Public Class ParticleSphere : Inherits CALNOTIX.Libs.GameToolsR2.ParticleArray
       '//IF: Check for error conditions.....................................
       If (StartIndex < 0) Then Throw New ArgumentOutOfRangeException("StartIndex")
       If (StartIndex > mintNumberOfParticles - 1) Then Throw New ArgumentOutOfRangeException("StartIndex")
-      If ((Count - 1) > mintNumberOfParticles) Then Throw New ArgumentOutOfRangeException("Count")
+      If ((Count - 1) > mintNumberOfParticles - 1) Then Throw New ArgumentOutOfRangeException("Count")
       If (Count < 1) Then Throw New ArgumentOutOfRangeException("Count")
-      If ((StartIndex + Count - 1) > mintNumberOfParticles) Then Throw New ArgumentOutOfRangeException("Count")
+      If ((StartIndex + Count - 1) > mintNumberOfParticles - 1) Then Throw New ArgumentOutOfRangeException("Count")
       '//IF: End checks....................................................
 
       Dim sngDistRange As Single = msngMax - msngMin
