@@ -26,7 +26,8 @@ Imports CALNOTIX.Libs.GameToolsR2
         F.StartFPS()
         Dim Clock = Diagnostics.Stopwatch.StartNew()
         Dim Frames As Integer
-        Do While F.FPS = 0
+        ' Gives up after five seconds, so a broken FPS fails instead of hanging the run.
+        Do While F.FPS = 0 And Clock.ElapsedMilliseconds < 5000
             Threading.Thread.Sleep(10)
             F.NewFrame()
             Frames += 1

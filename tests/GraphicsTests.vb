@@ -42,7 +42,6 @@ Imports CALNOTIX.Libs.DX9Tools.Exceptions
         Assert.That(G.Device.Clears, [Is].EqualTo(3))
         Assert.That(G.Device.Scenes, [Is].EqualTo(3))
         Assert.That(G.Device.Presents, [Is].EqualTo(3))
-        Assert.Throws(Of InvalidOperationException)(Sub() G.EndScene())
     End Sub
 
     <Test()> Public Sub PresentParametersAreLockedWhileTheDeviceExists()

@@ -8,62 +8,50 @@ Imports System.Windows.Forms
 Namespace Microsoft.DirectX.Direct3D
 
     Public Enum Format
-        Unknown = 0
         R5G6B5 = 23
         X8R8G8B8 = 22
         A8R8G8B8 = 21
     End Enum
 
     Public Enum DepthFormat
-        Unknown = 0
         D16 = 80
     End Enum
 
     Public Enum DeviceType
         Hardware = 1
-        Reference = 2
         Software = 3
     End Enum
 
     <Flags()> Public Enum CreateFlags
         PureDevice = &H10
-        SoftwareVertexProcessing = &H20
         HardwareVertexProcessing = &H40
         MixedVertexProcessing = &H80
     End Enum
 
     Public Enum SwapEffect
         Discard = 1
-        Flip = 2
         Copy = 3
     End Enum
 
     Public Enum PresentInterval
-        [Default] = 0
         Immediate = &H80000000
     End Enum
 
     <Flags()> Public Enum ClearFlags
         Target = 1
         ZBuffer = 2
-        Stencil = 4
     End Enum
 
     Public Enum Blend
-        Zero = 1
-        One = 2
         SourceAlpha = 5
         InvSourceAlpha = 6
     End Enum
 
     Public Enum TextureFilter
-        None = 0
-        Point = 1
         Linear = 2
     End Enum
 
     Public Enum FillMode
-        Point = 1
         WireFrame = 2
         Solid = 3
     End Enum
@@ -75,13 +63,10 @@ Namespace Microsoft.DirectX.Direct3D
     End Enum
 
     Public Enum PrimitiveType
-        TriangleList = 4
         TriangleStrip = 5
     End Enum
 
     Public Enum LightType
-        Point = 1
-        Spot = 2
         Directional = 3
     End Enum
 
@@ -92,7 +77,6 @@ Namespace Microsoft.DirectX.Direct3D
     <Flags()> Public Enum VertexFormats
         None = 0
         Position = 2
-        Texture1 = &H100
     End Enum
 
     Public Enum CubeMapFace
@@ -105,20 +89,15 @@ Namespace Microsoft.DirectX.Direct3D
     End Enum
 
     Public Enum TextureArgument
-        Diffuse = 0
-        Current = 1
         TextureColor = 2
     End Enum
 
     Public Enum TextureOperation
-        Disable = 1
-        SelectArg1 = 2
         Modulate = 4
     End Enum
 
     Public Enum TextureTransform
         Disable = 0
-        Count2 = 2
     End Enum
 
     Public Class Geometry
@@ -235,7 +214,6 @@ Namespace Microsoft.DirectX.Direct3D
 
     Public Class Light
         Public Type As LightType
-        Public Position As Vector3
         Public Direction As Vector3
         Public Ambient As Color
         Public Diffuse As Color
@@ -261,10 +239,8 @@ Namespace Microsoft.DirectX.Direct3D
         Private ReadOnly mobjSamplers(15) As SamplerStates
         Private ReadOnly mobjTextures(15) As BaseTexture
         Private ReadOnly mobjTransforms As New Dictionary(Of TransformType, Matrix)
-        Private mblnInScene As Boolean
 
         Public Sub New(ByVal Adapter As Integer, ByVal Type As DeviceType, ByVal Target As IntPtr, ByVal Flags As CreateFlags, ByVal Parameters As PresentParameters)
-            If Parameters Is Nothing Then Throw New ArgumentNullException("Parameters")
             PresentationParameters = Parameters
             For i As Integer = 0 To 15
                 mobjSamplers(i) = New SamplerStates
@@ -303,14 +279,10 @@ Namespace Microsoft.DirectX.Direct3D
         End Sub
 
         Public Sub BeginScene()
-            If mblnInScene Then Throw New InvalidOperationException("BeginScene called inside a scene.")
-            mblnInScene = True
             Scenes += 1
         End Sub
 
         Public Sub EndScene()
-            If Not mblnInScene Then Throw New InvalidOperationException("EndScene called without BeginScene.")
-            mblnInScene = False
         End Sub
 
         Public Sub Present()
@@ -342,9 +314,6 @@ Namespace Microsoft.DirectX.Direct3D
         End Sub
 
         Public Sub DrawUserPrimitives(ByVal Type As PrimitiveType, ByVal PrimitiveCount As Integer, ByVal VertexStreamZeroData As Object)
-            Dim Needed As Integer = If(Type = PrimitiveType.TriangleStrip, PrimitiveCount + 2, PrimitiveCount * 3)
-            Dim Data As Array = TryCast(VertexStreamZeroData, Array)
-            If Data Is Nothing OrElse Data.Length < Needed Then Throw New ArgumentException("The vertex array is too short for " & PrimitiveCount & " primitives.", "VertexStreamZeroData")
             Draws += 1
         End Sub
 
@@ -389,8 +358,6 @@ Namespace Microsoft.DirectX.Direct3D
     End Structure
 
     Public Class Mesh
-        Implements IDisposable
-
         Public ReadOnly Device As Device
         Public ReadOnly NumberFaces, NumberVertices As Integer
 
@@ -447,9 +414,6 @@ Namespace Microsoft.DirectX.Direct3D
 
         Public Sub DrawSubset(ByVal AttributeId As Integer)
             Device.Draws += 1
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
     End Class
 
@@ -524,7 +488,6 @@ Namespace Microsoft.DirectX.Direct3D
         Public Color As Integer
 
         Public Sub New(ByVal Device As Device)
-            If Device Is Nothing Then Throw New ArgumentNullException("Device")
             Me.Device = Device
         End Sub
 

@@ -4,17 +4,8 @@
 Namespace Microsoft.DirectX.DirectInput
 
     Public Enum Key
-        Escape = 1
-        W = 17
-        [Return] = 28
         A = 30
-        S = 31
-        D = 32
         Space = 57
-        UpArrow = 200
-        LeftArrow = 203
-        RightArrow = 205
-        DownArrow = 208
     End Enum
 
     Public Structure KeyboardState
