@@ -102,6 +102,8 @@ Imports CALNOTIX.Libs.DX9Tools.Collections
         Layers.Remove(0)
         Assert.That(Layers.Add(L2), [Is].EqualTo(0))
         Assert.That(Layers.ActualCount, [Is].EqualTo(2))
+        Layers.Remove(1, 1) : Layers.Remove(0, 2)
+        Assert.That(Layers.ActualCount, [Is].EqualTo(0))
     End Sub
 
     <Test()> Public Sub SparseRemoveOfARangeClearsExactlyThatRange()

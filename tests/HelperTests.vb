@@ -74,6 +74,8 @@ Imports CALNOTIX.Libs.DX9Tools.Collections
         Dim Freed As Integer = Stack.Add(Item(MatrixFunction.Add, Matrix.Identity))
         Stack.Add(Item(MatrixFunction.Multiply, Matrix.Scaling(New Vector3(2, 2, 2))))
         Stack.Remove(Freed)
+        ' Removing the empty slot again leaves the count of held items alone.
+        Stack.Remove(Freed, 1) : Stack.Remove(New Integer() {Freed})
         Dim M As Matrix = GeneralHelpers.BuildMatrixStack(Stack)
         ' Translate then scale: the translation is scaled too.
         Assert.That(New Single() {M.M11, M.M41, M.M42, M.M43, M.M44}, [Is].EqualTo(New Single() {2, 2, 4, 6, 1}))

@@ -145,8 +145,8 @@ Namespace Collections
             If mobjItems Is Nothing Then Throw New ArgumentOutOfRangeException
             If Index < 0 Then Throw New ArgumentOutOfRangeException
             If Index > mobjItems.Length - 1 Then Throw New ArgumentOutOfRangeException
+            If Not mobjItems(Index) Is Nothing Then mintActualCount -= 1
             mobjItems(Index) = Nothing
-            mintActualCount -= 1
         End Sub
 
         ''' <summary>
@@ -162,8 +162,8 @@ Namespace Collections
             For i = Indexs.GetLowerBound(0) To Indexs.GetUpperBound(0)
                 If Indexs(i) < 0 Then Throw New ArgumentOutOfRangeException
                 If Indexs(i) > mobjItems.Length - 1 Then Throw New ArgumentOutOfRangeException
+                If Not mobjItems(Indexs(i)) Is Nothing Then mintActualCount -= 1
                 mobjItems(Indexs(i)) = Nothing
-                mintActualCount -= 1
             Next
         End Sub
         ''' <summary>
@@ -180,8 +180,8 @@ Namespace Collections
             If Index + Count > mobjItems.Length Then Throw New ArgumentException
             Dim i As Integer
             For i = Index To Index + Count - 1
+                If Not mobjItems(i) Is Nothing Then mintActualCount -= 1
                 mobjItems(i) = Nothing
-                mintActualCount -= 1
             Next
         End Sub
         ''' <summary>
@@ -196,8 +196,8 @@ Namespace Collections
             i = Array.IndexOf(mobjItems, Item)
             ' An item that is not in the collection throws rather than being ignored.
             If i = -1 Then Throw New ArgumentOutOfRangeException
+            If Not mobjItems(i) Is Nothing Then mintActualCount -= 1
             mobjItems(i) = Nothing
-            mintActualCount -= 1
         End Sub
 #End Region
 
@@ -520,8 +520,8 @@ Namespace Collections
             If mobjItems Is Nothing Then Throw New ArgumentOutOfRangeException
             If Index < 0 Then Throw New ArgumentOutOfRangeException
             If Index > mobjItems.Length - 1 Then Throw New ArgumentOutOfRangeException
+            If Not mobjItems(Index) Is Nothing Then mintActualCount -= 1
             mobjItems(Index) = Nothing
-            mintActualCount -= 1
         End Sub
         Public Sub Remove(ByVal Indexs() As Integer)
             If mobjItems Is Nothing Then Throw New ArgumentOutOfRangeException
@@ -529,8 +529,8 @@ Namespace Collections
             For i = Indexs.GetLowerBound(0) To Indexs.GetUpperBound(0)
                 If Indexs(i) < 0 Then Throw New ArgumentOutOfRangeException
                 If Indexs(i) > mobjItems.Length - 1 Then Throw New ArgumentOutOfRangeException
+                If Not mobjItems(Indexs(i)) Is Nothing Then mintActualCount -= 1
                 mobjItems(Indexs(i)) = Nothing
-                mintActualCount -= 1
             Next
         End Sub
         Public Sub Remove(ByVal Index As Integer, ByVal Count As Integer)
@@ -540,8 +540,8 @@ Namespace Collections
             If Index + Count > mobjItems.Length Then Throw New ArgumentException
             Dim i As Integer
             For i = Index To Index + Count - 1
+                If Not mobjItems(i) Is Nothing Then mintActualCount -= 1
                 mobjItems(i) = Nothing
-                mintActualCount -= 1
             Next
         End Sub
         Public Sub Remove(ByVal Item As Texture)
@@ -550,8 +550,8 @@ Namespace Collections
             ' Only the first matching slot is freed.
             i = Array.IndexOf(mobjItems, Item)
             If i = -1 Then Throw New ArgumentOutOfRangeException
+            If Not mobjItems(i) Is Nothing Then mintActualCount -= 1
             mobjItems(i) = Nothing
-            mintActualCount -= 1
         End Sub
 #End Region
     End Class

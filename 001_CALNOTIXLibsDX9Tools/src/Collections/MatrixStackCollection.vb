@@ -102,8 +102,8 @@ Public Class MatrixStackCollection
         If mobjItems Is Nothing Then Throw New ArgumentOutOfRangeException
         If Index < 0 Then Throw New ArgumentOutOfRangeException
         If Index > mobjItems.Length - 1 Then Throw New ArgumentOutOfRangeException
+        If Not mobjItems(Index) Is Nothing Then mintActualCount = mintActualCount - 1
         mobjItems(Index) = Nothing
-        mintActualCount = mintActualCount - 1
     End Sub
 
     Public Sub Remove(ByVal Indexs() As Integer)
@@ -114,8 +114,8 @@ Public Class MatrixStackCollection
         For intI = Indexs.GetLowerBound(0) To Indexs.GetUpperBound(0)
             If Indexs(intI) < 0 Then Throw New ArgumentOutOfRangeException
             If Indexs(intI) > mobjItems.Length - 1 Then Throw New ArgumentOutOfRangeException
+            If Not mobjItems(Indexs(intI)) Is Nothing Then mintActualCount = mintActualCount - 1
             mobjItems(Indexs(intI)) = Nothing
-            mintActualCount = mintActualCount - 1
         Next intI
     End Sub
 
@@ -130,8 +130,8 @@ Public Class MatrixStackCollection
         If Index + Count > mobjItems.Length Then Throw New ArgumentException
 
         For lngIndex = Index To Index + Count - 1
+            If Not mobjItems(lngIndex) Is Nothing Then mintActualCount = mintActualCount - 1
             mobjItems(lngIndex) = Nothing
-            mintActualCount = mintActualCount - 1
         Next lngIndex
     End Sub
 
@@ -143,8 +143,8 @@ Public Class MatrixStackCollection
 
         If IIndex = -1 Then Throw New ArgumentOutOfRangeException
 
+        If Not mobjItems(IIndex) Is Nothing Then mintActualCount = mintActualCount - 1
         mobjItems(IIndex) = Nothing
-        mintActualCount = mintActualCount - 1
     End Sub
 End Class
 End Namespace

@@ -113,8 +113,8 @@ Namespace Collections
             If mobjItems Is Nothing = True Then Throw New ArgumentOutOfRangeException()
             If Index < 0 Then Throw New ArgumentOutOfRangeException()
             If Index > mobjItems.Length - 1 Then Throw New ArgumentOutOfRangeException
+            If Not mobjItems(Index) Is Nothing Then mintActualCount -= 1
             mobjItems(Index) = Nothing
-            mintActualCount -= 1
         End Sub
         Public Sub Remove(ByVal Indexs() As Integer)
             If mobjItems Is Nothing = True Then Throw New ArgumentOutOfRangeException()
@@ -124,8 +124,8 @@ Namespace Collections
             For i = Indexs.GetLowerBound(0) To Indexs.GetUpperBound(0)
                 If Indexs(i) < 0 Then Throw New ArgumentOutOfRangeException
                 If Indexs(i) > mobjItems.Length - 1 Then Throw New ArgumentOutOfRangeException()
+                If Not mobjItems(Indexs(i)) Is Nothing Then mintActualCount -= 1
                 mobjItems(Indexs(i)) = Nothing
-                mintActualCount -= 1
             Next
 
         End Sub
@@ -138,8 +138,8 @@ Namespace Collections
             If Index + Count > mobjItems.Length Then Throw New ArgumentException()
             Dim i As Integer
             For i = Index To Index + Count - 1
+                If Not mobjItems(i) Is Nothing Then mintActualCount -= 1
                 mobjItems(i) = Nothing
-                mintActualCount -= 1
             Next
 
         End Sub
@@ -151,8 +151,8 @@ Namespace Collections
             ' is not held throws.
             mintIndex = Array.IndexOf(mobjItems, Item)
             If mintIndex = -1 Then Throw New ArgumentOutOfRangeException()
+            If Not mobjItems(mintIndex) Is Nothing Then mintActualCount -= 1
             mobjItems(mintIndex) = Nothing
-            mintActualCount -= 1
 
 
         End Sub

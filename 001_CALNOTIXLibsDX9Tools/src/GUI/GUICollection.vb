@@ -144,9 +144,9 @@ Public Class GUICollection
         If Index < 0 Then Throw New ArgumentOutOfRangeException()
         If Index > mobjItems.Length - 1 Then Throw New ArgumentOutOfRangeException()
 
-        mobjItems(Index) = Nothing
+        If mobjItems(Index) IsNot Nothing Then mintActualCount -= 1
 
-        mintActualCount -= 1
+        mobjItems(Index) = Nothing
 
     End Sub
 
@@ -163,9 +163,9 @@ Public Class GUICollection
             If Indexs(i) < 0 Then Throw New ArgumentOutOfRangeException()
             If Indexs(i) > mobjItems.Length - 1 Then Throw New ArgumentOutOfRangeException()
 
-            mobjItems(Indexs(i)) = Nothing
+            If mobjItems(Indexs(i)) IsNot Nothing Then mintActualCount -= 1
 
-            mintActualCount -= 1
+            mobjItems(Indexs(i)) = Nothing
 
         Next
 
@@ -184,9 +184,9 @@ Public Class GUICollection
 
         For i = Index To Index + Count - 1
 
-            mobjItems(i) = Nothing
+            If mobjItems(i) IsNot Nothing Then mintActualCount -= 1
 
-            mintActualCount -= 1
+            mobjItems(i) = Nothing
 
         Next
 
@@ -202,9 +202,9 @@ Public Class GUICollection
         lngIndex = Array.IndexOf(mobjItems, Item)
         If lngIndex = -1 Then Throw New ArgumentOutOfRangeException()
 
-        mobjItems(lngIndex) = Nothing
+        If mobjItems(lngIndex) IsNot Nothing Then mintActualCount -= 1
 
-        mintActualCount -= 1
+        mobjItems(lngIndex) = Nothing
 
     End Sub
 
