@@ -223,7 +223,7 @@ Public Class DX9Graphics
             exTmp = ex
             ' Any exception inside the Try, including one from OneTimeInit, surfaces as
             ' DX9ToolsBaseError with this message.
-            Throw New Exceptions.DX9ToolsBaseError("Could not initialise graphics.")
+            Throw New Exceptions.DX9ToolsBaseError("Could not initialise graphics.", ex)
         End Try
         TExit("CALNOTIX.Libs.DX9Tools.DX9Graphics.New", True)
     End Sub
@@ -293,7 +293,7 @@ Public Class DX9Graphics
         TInfo("Checking depth stencil")
         ' Only D16 is tried. If it is not supported, this throws rather than creating a device
         ' without a depth buffer.
-        If Manager.CheckDepthStencilMatch(0, DevType, mobjPresent.BackBufferFormat, mobjPresent.BackBufferFormat, DepthFormat.D16) Then
+        If Manager.CheckDepthStencilMatch(Adapter, DevType, mobjPresent.BackBufferFormat, mobjPresent.BackBufferFormat, DepthFormat.D16) Then
             mobjPresent.AutoDepthStencilFormat = DepthFormat.D16
             mobjPresent.EnableAutoDepthStencil = True
             TInfo("Adapter (" & Adapter.ToString & ") supports 16bit depth buffer.", "CALNOTIX.Libs.DX9Tools.DX9Graphics.OneTimeInit")
@@ -306,7 +306,7 @@ Public Class DX9Graphics
         Caps = Manager.GetDeviceCaps(Adapter, DevType)
 
         ' Hardware transform and lighting leads to hardware vertex processing, made pure when
-        ' supported; otherwise mixed processing. A pure device does not return render state, so
+        ' supported; otherwise software processing. A pure device does not return render state, so
         ' code must not read RenderState back.
         If (Caps.DeviceCaps.SupportsHardwareTransformAndLight) Then
             If (Caps.DeviceCaps.SupportsPureDevice) Then
@@ -315,7 +315,7 @@ Public Class DX9Graphics
                 Flags = CreateFlags.HardwareVertexProcessing
             End If
         Else
-            Flags = CreateFlags.MixedVertexProcessing
+            Flags = CreateFlags.SoftwareVertexProcessing
         End If
         TDataDump(Flags.ToString, "DevFlags", "CALNOTIX.Libs.DX9Tools.DX9Graphics.OneTimeInit")
 

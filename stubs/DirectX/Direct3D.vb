@@ -24,8 +24,8 @@ Namespace Microsoft.DirectX.Direct3D
 
     <Flags()> Public Enum CreateFlags
         PureDevice = &H10
+        SoftwareVertexProcessing = &H20
         HardwareVertexProcessing = &H40
-        MixedVertexProcessing = &H80
     End Enum
 
     Public Enum SwapEffect
