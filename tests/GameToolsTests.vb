@@ -75,6 +75,9 @@ Imports CALNOTIX.Libs.GameToolsR2
         L.Update()
         Assert.That(L.Value, [Is].EqualTo(8))
         Assert.That(L.Direction, [Is].EqualTo(Direction.TowardsMin))
+        L = New Looping(0, 10, 1, 3, Direction.TowardsMin)
+        L.Update()
+        Assert.That(L.IsDone, [Is].True)
     End Sub
 
     <Test()> Public Sub ParticleBoxPlacesParticlesFromItsCenterWithinItsSize()

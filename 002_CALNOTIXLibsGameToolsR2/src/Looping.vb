@@ -46,9 +46,9 @@ Public Class Looping : Inherits CALNOTIX.Libs.GameToolsR2.PingPong
    ''' <summary>This is true if the looping has reached the end of the show</summary>
    Public ReadOnly Property IsDone() As Boolean
       Get
-         '//IF: If we own't wrap then this is true when value >= max
+         '//IF: If we own't wrap then this is true when value passes the bound it runs towards
          If mblnDoLoop = True Then Return False
-         ' Only the Max bound is tested, whatever the direction.
+         If menuDirection = Direction.TowardsMin Then Return (msinValue <= msinMin)
          Return (msinValue >= msinMax)
       End Get
    End Property
