@@ -59,11 +59,11 @@ Public Class GUI
 
         ' Texture coordinates run from 0,0 at the top-left corner to 1,1 at the bottom-right, so a
         ' bound texture is stretched over the whole rectangle.
-        SetVertexData(VertexIndex.Left_Right_Top, New CustomVertex.TransformedColoredTextured(Left, Top, 0, RHW, Color.ToArgb, 0, 0))
-        SetVertexData(VertexIndex.Right_Top, New CustomVertex.TransformedColoredTextured(Left + Width, Top, 0, RHW, Color.ToArgb, 1, 0))
+        SetVertexData(VertexIndex.TopLeft, New CustomVertex.TransformedColoredTextured(Left, Top, 0, RHW, Color.ToArgb, 0, 0))
+        SetVertexData(VertexIndex.TopRight, New CustomVertex.TransformedColoredTextured(Left + Width, Top, 0, RHW, Color.ToArgb, 1, 0))
 
-        SetVertexData(VertexIndex.Left_Bottom, New CustomVertex.TransformedColoredTextured(Left, Top + Height, 0, RHW, Color.ToArgb, 0, 1))
-        SetVertexData(VertexIndex.Right_Bottom, New CustomVertex.TransformedColoredTextured(Left + Width, Top + Height, 0, RHW, Color.ToArgb, 1, 1))
+        SetVertexData(VertexIndex.BottomLeft, New CustomVertex.TransformedColoredTextured(Left, Top + Height, 0, RHW, Color.ToArgb, 0, 1))
+        SetVertexData(VertexIndex.BottomRight, New CustomVertex.TransformedColoredTextured(Left + Width, Top + Height, 0, RHW, Color.ToArgb, 1, 1))
 
     End Sub
 
@@ -174,13 +174,13 @@ Public Class GUI
     Public Property Height() As Single Implements IGUI.Height
 
         Get
-            Return mobjVerts(VertexIndex.Left_Bottom).Y - mobjVerts(VertexIndex.Left_Right_Top).Y
+            Return mobjVerts(VertexIndex.BottomLeft).Y - mobjVerts(VertexIndex.TopLeft).Y
         End Get
 
         Set(ByVal Value As Single)
 
-            mobjVerts(VertexIndex.Left_Bottom).Y = mobjVerts(VertexIndex.Left_Right_Top).Y + Value
-            mobjVerts(VertexIndex.Right_Bottom).Y = mobjVerts(VertexIndex.Right_Top).Y + Value
+            mobjVerts(VertexIndex.BottomLeft).Y = mobjVerts(VertexIndex.TopLeft).Y + Value
+            mobjVerts(VertexIndex.BottomRight).Y = mobjVerts(VertexIndex.TopRight).Y + Value
 
         End Set
 
@@ -197,13 +197,13 @@ Public Class GUI
     Public Property Left() As Single Implements IGUI.Left
 
         Get
-            Return mobjVerts(VertexIndex.Left_Right_Top).X
+            Return mobjVerts(VertexIndex.TopLeft).X
         End Get
 
         Set(ByVal Value As Single)
 
-            mobjVerts(VertexIndex.Left_Right_Top).X = Value
-            mobjVerts(VertexIndex.Left_Bottom).X = Value
+            mobjVerts(VertexIndex.TopLeft).X = Value
+            mobjVerts(VertexIndex.BottomLeft).X = Value
 
         End Set
 
@@ -221,13 +221,13 @@ Public Class GUI
     Public Property Top() As Single Implements IGUI.Top
 
         Get
-            Return mobjVerts(VertexIndex.Left_Right_Top).Y
+            Return mobjVerts(VertexIndex.TopLeft).Y
         End Get
 
         Set(ByVal Value As Single)
 
-            mobjVerts(VertexIndex.Left_Right_Top).Y = Value
-            mobjVerts(VertexIndex.Right_Top).Y = Value
+            mobjVerts(VertexIndex.TopLeft).Y = Value
+            mobjVerts(VertexIndex.TopRight).Y = Value
 
         End Set
 
@@ -244,13 +244,13 @@ Public Class GUI
     Public Property Width() As Single Implements IGUI.Width
 
         Get
-            Return mobjVerts(VertexIndex.Right_Top).X - mobjVerts(VertexIndex.Left_Right_Top).X
+            Return mobjVerts(VertexIndex.TopRight).X - mobjVerts(VertexIndex.TopLeft).X
         End Get
 
         Set(ByVal Value As Single)
 
-            mobjVerts(VertexIndex.Right_Top).X = mobjVerts(VertexIndex.Left_Right_Top).X + Value
-            mobjVerts(VertexIndex.Right_Bottom).X = mobjVerts(VertexIndex.Left_Bottom).X + Value
+            mobjVerts(VertexIndex.TopRight).X = mobjVerts(VertexIndex.TopLeft).X + Value
+            mobjVerts(VertexIndex.BottomRight).X = mobjVerts(VertexIndex.BottomLeft).X + Value
         End Set
 
     End Property
@@ -344,10 +344,10 @@ Public Class GUI
     ''' </summary>
     Public Sub SetVertexData(ByVal RHW As Single)
 
-        mobjVerts(VertexIndex.Left_Right_Top).Rhw = RHW
-        mobjVerts(VertexIndex.Right_Top).Rhw = RHW
-        mobjVerts(VertexIndex.Left_Bottom).Rhw = RHW
-        mobjVerts(VertexIndex.Right_Bottom).Rhw = RHW
+        mobjVerts(VertexIndex.TopLeft).Rhw = RHW
+        mobjVerts(VertexIndex.TopRight).Rhw = RHW
+        mobjVerts(VertexIndex.BottomLeft).Rhw = RHW
+        mobjVerts(VertexIndex.BottomRight).Rhw = RHW
 
     End Sub
 
@@ -363,10 +363,10 @@ Public Class GUI
     ''' </summary>
     Public Sub SetVertexData(ByVal Color As Color)
 
-        mobjVerts(VertexIndex.Left_Right_Top).Color = Color.ToArgb
-        mobjVerts(VertexIndex.Right_Top).Color = Color.ToArgb
-        mobjVerts(VertexIndex.Left_Bottom).Color = Color.ToArgb
-        mobjVerts(VertexIndex.Right_Bottom).Color = Color.ToArgb
+        mobjVerts(VertexIndex.TopLeft).Color = Color.ToArgb
+        mobjVerts(VertexIndex.TopRight).Color = Color.ToArgb
+        mobjVerts(VertexIndex.BottomLeft).Color = Color.ToArgb
+        mobjVerts(VertexIndex.BottomRight).Color = Color.ToArgb
 
     End Sub
 

@@ -81,44 +81,44 @@ Public Class GUIIndexed
 
   Public Property Height() As Single Implements IGUI.Height
     Get
-      Return mobjVerts(1).Y - mobjVerts(0).Y
+      Return mobjVerts(VertexIndex.BottomLeft).Y - mobjVerts(VertexIndex.TopLeft).Y
     End Get
     Set(ByVal value As Single)
       ' The bottom vertices are placed relative to the current top vertices. Setting Top
       ' afterwards moves only the top edge.
-      mobjVerts(1).Y = mobjVerts(0).Y + value
-      mobjVerts(3).Y = mobjVerts(2).Y + value
+      mobjVerts(VertexIndex.BottomLeft).Y = mobjVerts(VertexIndex.TopLeft).Y + value
+      mobjVerts(VertexIndex.BottomRight).Y = mobjVerts(VertexIndex.TopRight).Y + value
     End Set
   End Property
 
   Public Property Left() As Single Implements IGUI.Left
     Get
-      Return mobjVerts(0).X
+      Return mobjVerts(VertexIndex.TopLeft).X
     End Get
     Set(ByVal value As Single)
       ' Only the left edge moves, so the width changes. To move the panel, set Left before Width.
-      mobjVerts(0).X = value
-      mobjVerts(1).X = value
+      mobjVerts(VertexIndex.TopLeft).X = value
+      mobjVerts(VertexIndex.BottomLeft).X = value
     End Set
   End Property
 
   Public Property Top() As Single Implements IGUI.Top
     Get
-      Return mobjVerts(0).Y
+      Return mobjVerts(VertexIndex.TopLeft).Y
     End Get
     Set(ByVal value As Single)
-      mobjVerts(0).Y = value
-      mobjVerts(2).Y = value
+      mobjVerts(VertexIndex.TopLeft).Y = value
+      mobjVerts(VertexIndex.TopRight).Y = value
     End Set
   End Property
 
   Public Property Width() As Single Implements IGUI.Width
     Get
-      Return mobjVerts(2).X - mobjVerts(0).X
+      Return mobjVerts(VertexIndex.TopRight).X - mobjVerts(VertexIndex.TopLeft).X
     End Get
     Set(ByVal value As Single)
-      mobjVerts(2).X = mobjVerts(0).X + value
-      mobjVerts(3).X = mobjVerts(1).X + value
+      mobjVerts(VertexIndex.TopRight).X = mobjVerts(VertexIndex.TopLeft).X + value
+      mobjVerts(VertexIndex.BottomRight).X = mobjVerts(VertexIndex.BottomLeft).X + value
     End Set
   End Property
 
@@ -169,11 +169,11 @@ Public Class GUIIndexed
     For i As Integer = 0 To 7
       mintTextureIndex(i) = -1
     Next
-    SetVertexData(VertexIndex.Upper_Left, New Direct3D.CustomVertex.TransformedColoredTextured(Left, Top, 0, RHW, Color.ToArgb, 0, 0))
+    SetVertexData(VertexIndex.TopLeft, New Direct3D.CustomVertex.TransformedColoredTextured(Left, Top, 0, RHW, Color.ToArgb, 0, 0))
     ' Texture coordinates 0 to 1 stretch the whole texture once across the quad.
-    SetVertexData(VertexIndex.Upper_Right, New Direct3D.CustomVertex.TransformedColoredTextured(Left + Width, Top, 0, RHW, Color.ToArgb, 1, 0))
-    SetVertexData(VertexIndex.Lower_Left, New Direct3D.CustomVertex.TransformedColoredTextured(Left, Top + Height, 0, RHW, Color.ToArgb, 0, 1))
-    SetVertexData(VertexIndex.Lower_Right, New Direct3D.CustomVertex.TransformedColoredTextured(Left + Width, Top + Height, 0, RHW, Color.ToArgb, 1, 1))
+    SetVertexData(VertexIndex.TopRight, New Direct3D.CustomVertex.TransformedColoredTextured(Left + Width, Top, 0, RHW, Color.ToArgb, 1, 0))
+    SetVertexData(VertexIndex.BottomLeft, New Direct3D.CustomVertex.TransformedColoredTextured(Left, Top + Height, 0, RHW, Color.ToArgb, 0, 1))
+    SetVertexData(VertexIndex.BottomRight, New Direct3D.CustomVertex.TransformedColoredTextured(Left + Width, Top + Height, 0, RHW, Color.ToArgb, 1, 1))
   End Sub
 
   Public Sub New(ByVal Bounds As Rectangle, ByVal Color As System.Drawing.Color, ByVal RHW As Single)
@@ -227,10 +227,10 @@ Public Class GUIIndexed
   End Sub
 
   Public Sub SetVertexData(ByVal RHW As Single)
-    mobjVerts(VertexIndex.Upper_Left).Rhw = RHW
-    mobjVerts(VertexIndex.Upper_Right).Rhw = RHW
-    mobjVerts(VertexIndex.Lower_Left).Rhw = RHW
-    mobjVerts(VertexIndex.Lower_Right).Rhw = RHW
+    mobjVerts(VertexIndex.TopLeft).Rhw = RHW
+    mobjVerts(VertexIndex.TopRight).Rhw = RHW
+    mobjVerts(VertexIndex.BottomLeft).Rhw = RHW
+    mobjVerts(VertexIndex.BottomRight).Rhw = RHW
   End Sub
 
   Public Sub SetVertexData(ByVal Index As VertexIndex, ByVal RHW As Single)
@@ -238,10 +238,10 @@ Public Class GUIIndexed
   End Sub
 
   Public Sub SetVertexData(ByVal Color As System.Drawing.Color)
-    mobjVerts(VertexIndex.Upper_Left).Color = Color.ToArgb
-    mobjVerts(VertexIndex.Upper_Right).Color = Color.ToArgb
-    mobjVerts(VertexIndex.Lower_Left).Color = Color.ToArgb
-    mobjVerts(VertexIndex.Lower_Right).Color = Color.ToArgb
+    mobjVerts(VertexIndex.TopLeft).Color = Color.ToArgb
+    mobjVerts(VertexIndex.TopRight).Color = Color.ToArgb
+    mobjVerts(VertexIndex.BottomLeft).Color = Color.ToArgb
+    mobjVerts(VertexIndex.BottomRight).Color = Color.ToArgb
   End Sub
 
   Public Sub SetVertexData(ByVal Index As VertexIndex, ByVal Color As System.Drawing.Color)

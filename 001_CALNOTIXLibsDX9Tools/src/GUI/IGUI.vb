@@ -47,15 +47,6 @@ Public Enum VertexIndex
     TopRight = 2
     BottomLeft = 1
     BottomRight = 3
-    ' The same corners under the names the panels use.
-    Left_Right_Top = 0
-    Right_Top = 2
-    Left_Bottom = 1
-    Right_Bottom = 3
-    Upper_Left = 0
-    Upper_Right = 2
-    Lower_Left = 1
-    Lower_Right = 3
 End Enum
 
 End Namespace
