@@ -111,7 +111,7 @@ Public Class Camera
         ' Single division by zero does not throw. A zero X difference with a nonzero Y
         ' difference gives Infinity, whose arc tangent is 90 degrees. Only S equal to D gives
         ' 0/0, which is NaN.
-        Dim trad As Single = CSng(Math.Abs(D.Y - S.Y) / Math.Abs(D.X - S.X))
+        Dim trad As Single = Math.Abs(D.Y - S.Y) / Math.Abs(D.X - S.X)
         ' Coincident points have no direction. Treating them as 0 keeps NaN out of the degree
         ' conversion and CInt.
         If Single.IsNaN(trad) Then trad = 0
@@ -124,10 +124,8 @@ Public Class Camera
     ''' coincident points return NaN.
     ''' </summary>
     Private Function GetAngle(ByVal S As Vector2, ByVal D As Vector2) As Single
-        Dim Ang As Single
-        Dim trad As Single = CSng(Math.Abs(D.Y - S.Y) / Math.Abs(D.X - S.X))
-        Ang = CSng(Math.Atan(trad))
-        Return Ang
+        Dim trad As Single = Math.Abs(D.Y - S.Y) / Math.Abs(D.X - S.X)
+        Return CSng(Math.Atan(trad))
     End Function
 
     ''' <summary>

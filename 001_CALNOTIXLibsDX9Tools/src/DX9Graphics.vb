@@ -205,7 +205,6 @@ Public Class DX9Graphics
     End Sub
 
     Public Sub New(ByVal Target As IntPtr, ByVal Width As Int32, ByVal Height As Int32, Optional ByVal Adapter As Integer = 0)
-        Dim exTmp As Exception
 
         TEnter("CALNOTIX.Libs.DX9Tools.DX9Graphics.New", True)
         TDataDump(Adapter.ToString, "Adapter", "CALNOTIX.Libs.DX9Tools.DX9Graphics.New")
@@ -220,7 +219,6 @@ Public Class DX9Graphics
             mobjPresent.BackBufferHeight = Height
             OneTimeInit(Target, Adapter)
         Catch ex As Exception
-            exTmp = ex
             ' Any exception inside the Try, including one from OneTimeInit, surfaces as
             ' DX9ToolsBaseError with this message.
             Throw New Exceptions.DX9ToolsBaseError("Could not initialise graphics.", ex)
@@ -235,7 +233,6 @@ Public Class DX9Graphics
     End Sub
 
     Public Sub New(ByVal Target As IntPtr, ByVal Width As Integer, ByVal Height As Integer, ByVal Depth As Format, Optional ByVal Adapter As Integer = 0)
-        Dim exTmp As Exception
         TEnter("CALNOTIX.Libs.DX9Tools.DX9Graphics.New", True)
         TDataDump(Width.ToString, "Width", "CALNOTIX.Libs.DX9Tools.DX9Graphics.New")
         TDataDump(Height.ToString, "Height", "CALNOTIX.Libs.DX9Tools.DX9Graphics.New")
@@ -256,7 +253,6 @@ Public Class DX9Graphics
             mobjPresent.BackBufferFormat = Depth
             OneTimeInit(Target, Adapter)
         Catch ex As Exception
-            exTmp = ex
             Throw New Exceptions.DX9ToolsBaseError("Could not initialize graphics.", ex)
         End Try
         TExit("CALNOTIX.Libs.DX9Tools.DX9Graphics.New", True)
@@ -267,7 +263,7 @@ Public Class DX9Graphics
     ''' depth checks read them. It picks the device type, depth buffer and vertex processing flags,
     ''' creates the device and sets the default render state.
     ''' </summary>
-    Private Sub OneTimeInit(ByVal Ctrl As IntPtr, Optional ByVal Adapter As Integer = 0)
+    Private Sub OneTimeInit(ByVal Target As IntPtr, Optional ByVal Adapter As Integer = 0)
         Dim Caps As Caps
         Dim Flags As CreateFlags
         Dim DevType As DeviceType = DeviceType.Hardware
@@ -319,11 +315,11 @@ Public Class DX9Graphics
         End If
         TDataDump(Flags.ToString, "DevFlags", "CALNOTIX.Libs.DX9Tools.DX9Graphics.OneTimeInit")
 
-        mobjD3D = New Device(Info.Adapter, DevType, Ctrl, Flags, mobjPresent)
+        mobjD3D = New Device(Info.Adapter, DevType, Target, Flags, mobjPresent)
 
         If mobjD3D Is Nothing Then
             DevType = DeviceType.Software
-            mobjD3D = New Device(Info.Adapter, DevType, Ctrl, Flags, mobjPresent)
+            mobjD3D = New Device(Info.Adapter, DevType, Target, Flags, mobjPresent)
         End If
 
         If (mobjD3D Is Nothing) Then

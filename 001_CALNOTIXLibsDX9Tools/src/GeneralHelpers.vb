@@ -152,7 +152,7 @@ Public Class GeneralHelpers
 					' A texture index of -1 means no texture. When Textures is Nothing, every
 					' stage is cleared.
 					If (M(y) <> -1) And (Textures IsNot Nothing) Then
-						Item.Mesh.Device.SetTexture(y, CType(Textures.Item(M(y)), BaseTexture))
+						Item.Mesh.Device.SetTexture(y, Textures.Item(M(y)))
 					Else
 						' The stage is cleared explicitly so a texture left by the previous subset
 						' is not drawn on this one.

@@ -25,7 +25,7 @@ Public Module Animation
         If T.CurrentKeyIndex > T.Count - 1 Then T.CurrentKeyIndex = 0
 
         ' Example: 105 ticks elapsed into a key whose Time is 420 gives 0.25.
-        fltPercent = (lngCurrentTime - T.BaseTime) / DirectCast(T.GetCurrentKey, DX9Tools.Animation.IKey).Time
+        fltPercent = (lngCurrentTime - T.BaseTime) / T.GetCurrentKey.Time
         If fltPercent > 1 Then fltPercent = 1
         ' The last key blends toward key 0 through GetNextKey, so the track loops.
         Return Vector3.Lerp(T.GetCurrentKey.Value, T.GetNextKey.Value, fltPercent)

@@ -76,7 +76,7 @@ Namespace Collections
         Public Sub Clear()
             ' Dropping the array frees every slot at once. Indexes handed out earlier stop being
             ' valid, and the next Add starts again at index 0.
-            mobjItems = Nothing
+            Erase mobjItems
             mobjItems = Nothing
             mintActualCount = 0
         End Sub
@@ -463,7 +463,7 @@ Namespace Collections
         ''' </summary>
         Public Sub Clear()
             ' Only the references are dropped; the textures are not disposed here.
-            mobjItems = Nothing
+            Erase mobjItems
             mobjItems = Nothing
             mintActualCount = 0
         End Sub

@@ -89,9 +89,7 @@ Namespace Collections
                 If mobjItems(Index) Is Nothing Then
                     If Value Is Nothing = False Then mintActualCount += 1
                 Else
-                    ' Not applies to the whole comparison, so this is true only when Value is
-                    ' Nothing.
-                    If Not Value Is Nothing = False Then mintActualCount -= 1
+                    If Value Is Nothing Then mintActualCount -= 1
                 End If
                 mobjItems(Index) = Value
             End Set
