@@ -1,7 +1,7 @@
 Imports System.Runtime.InteropServices
 
 ''' <summary>Used to get the FPS stats of your program.</summary>
-<ComClass(("83D3B2EF-28BE-493B-A648-3D79591CF3EA"), ("5AA03E73-7D80-4D5A-B2ED-BE814E3002A9"), ("95494DB0-5D15-4774-9AD8-D0217DB9490B"))> _
+<ComClass(FPS.ClassId, FPS.InterfaceId, FPS.EventsId)> _
 Public Class FPS
 
 #Region "Private Members"
@@ -21,10 +21,6 @@ Public Class FPS
    ' These  GUIDs provide the COM identity for this class 
    ' and its COM interfaces.
    Public Const ClassId As String = "83D3B2EF-28BE-493B-A648-3D79591CF3EA"
-   ''' <summary>
-   ''' The ComClass attribute on this class repeats these GUID strings as literals, so the two
-   ''' must be changed together.
-   ''' </summary>
    Public Const InterfaceId As String = "5AA03E73-7D80-4D5A-B2ED-BE814E3002A9"
    Public Const EventsId As String = "95494DB0-5D15-4774-9AD8-D0217DB9490B"
 #End Region

@@ -129,7 +129,7 @@ Public MustInherit Class ParticleArray : Implements IParticleArray
          '//IF: Loop through the rest and add them....
          For Counter = StartIndex + 1 To StartIndex + Count - 1
             '//IF: Make room for the next one.....
-            ReDim Preserve return_array((return_array.Length + 1) - 1)
+            ReDim Preserve return_array(return_array.Length)
             ' The result grows by one element per particle copied and ends with Count elements,
             ' starting at index 0. For example, StartIndex 2 and Count 3 copies slots 2, 3 and
             ' 4.
